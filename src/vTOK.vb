@@ -238,6 +238,15 @@ Public Class vTOK
         BabaNo = JyoCD()
     End Function
 
+    ' A special-race (TK) record is registered before the race and holds no track condition.
+    Function JotaiSiba() As String
+        JotaiSiba = ""
+    End Function
+
+    Function JotaiDirt() As String
+        JotaiDirt = ""
+    End Function
+
     Function Kaiji() As String
         Kaiji = 受渡.MidB(JraText, 22, 2) '開催回次[第N回]
     End Function

@@ -1,0 +1,4 @@
+Module シートオッズ
+    Public Sub Excel_Odds(ByVal ExcelView As Integer)
+    End Sub
+End Module
