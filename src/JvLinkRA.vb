@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 ''' <summary>
-''' Rebuilds per-card entry, race and horse files from the full SE, RA and UM dumps under Rcov. It
+''' Rebuilds per-card entry, race and horse files from the full SE, RA and UM dumps under RCOV. It
 ''' matches rows by key with a forward-only scan over each table.
 ''' </summary>
 Public Class JvLinkRA
@@ -69,10 +69,10 @@ Public Class JvLinkRA
         ReDim SE(0)
         ' Both SE.txt and RA.txt must exist. UM.txt is optional, and without it UM keeps only slot
         ' 0.
-        If System.IO.File.Exists(オープン.DenPath + "\Rcov\SE.txt") And System.IO.File.Exists(オープン.DenPath + "\Rcov\RA.txt") Then
+        If System.IO.File.Exists(オープン.DenPath + "\RCOV\SE.txt") And System.IO.File.Exists(オープン.DenPath + "\RCOV\RA.txt") Then
             frmMain.ToolStripStatusLabel3.Text = "SE.txt 読込中"
             frmMain.ToolStripStatusLabel4.Text = "データ変換中"
-            Dim Sr As New IO.StreamReader(オープン.DenPath + "\Rcov\SE.txt", System.Text.Encoding.Default)
+            Dim Sr As New IO.StreamReader(オープン.DenPath + "\RCOV\SE.txt", System.Text.Encoding.Default)
             Dim Str As String = ""
             Do Until Sr.EndOfStream = True
                 Str = Sr.ReadLine
@@ -97,7 +97,7 @@ Public Class JvLinkRA
             Sr.Close()
             frmMain.ToolStripStatusLabel3.Text = "RA.txt 読込中"
             Dim RA(0) As Sei_Info
-            Sr = New IO.StreamReader(オープン.DenPath + "\Rcov\RA.txt", System.Text.Encoding.Default)
+            Sr = New IO.StreamReader(オープン.DenPath + "\RCOV\RA.txt", System.Text.Encoding.Default)
             Str = ""
             Row = 0
             Do Until Sr.EndOfStream = True
@@ -115,9 +115,9 @@ Public Class JvLinkRA
             Loop
             Sr.Close()
             Dim UM(0) As Sei_Info
-            If System.IO.File.Exists(オープン.DenPath + "\Rcov\UM.txt") Then
+            If System.IO.File.Exists(オープン.DenPath + "\RCOV\UM.txt") Then
                 frmMain.ToolStripStatusLabel3.Text = "UM.txt 読込中"
-                Sr = New IO.StreamReader(オープン.DenPath + "\Rcov\UM.txt", System.Text.Encoding.Default)
+                Sr = New IO.StreamReader(オープン.DenPath + "\RCOV\UM.txt", System.Text.Encoding.Default)
                 Str = ""
                 Row = 0
                 Do Until Sr.EndOfStream = True
@@ -143,31 +143,31 @@ Public Class JvLinkRA
                 ' The master files are copied only when the card's folder already exists, with
                 ' overwrite on so a rerun replaces them.
                 If System.IO.Directory.Exists(OutFile) Then
-                    Dim PathW As String = オープン.DenPath + "Rcov\Kisi.txt"
+                    Dim PathW As String = オープン.DenPath + "RCOV\Kisi.txt"
                     Dim PathW2 As String = オープン.DenPath + "Den\" & Microsoft.VisualBasic.Left(InFile, 4) & "\" & InFile & "KS.txt"
                     If System.IO.File.Exists(PathW) = True Then
                         System.IO.File.Copy(PathW, PathW2, True)
                     End If
 
-                    PathW = オープン.DenPath + "Rcov\Chok.txt"
+                    PathW = オープン.DenPath + "RCOV\Chok.txt"
                     PathW2 = オープン.DenPath + "Den\" & Microsoft.VisualBasic.Left(InFile, 4) & "\" & InFile & "CH.txt"
                     If System.IO.File.Exists(PathW) = True Then
                         System.IO.File.Copy(PathW, PathW2, True)
                     End If
 
-                    PathW = オープン.DenPath + "Rcov\Record.txt"
+                    PathW = オープン.DenPath + "RCOV\Record.txt"
                     PathW2 = オープン.DenPath + "Den\" & Microsoft.VisualBasic.Left(InFile, 4) & "\" & InFile & "RC.txt"
                     If System.IO.File.Exists(PathW) = True Then
                         System.IO.File.Copy(PathW, PathW2, True)
                     End If
 
-                    PathW = オープン.DenPath + "Rcov\Breeder.txt"
+                    PathW = オープン.DenPath + "RCOV\Breeder.txt"
                     PathW2 = オープン.DenPath + "Den\" & Microsoft.VisualBasic.Left(InFile, 4) & "\" & InFile & "BR.txt"
                     If System.IO.File.Exists(PathW) = True Then
                         System.IO.File.Copy(PathW, PathW2, True)
                     End If
 
-                    PathW = オープン.DenPath + "Rcov\Banusi.txt"
+                    PathW = オープン.DenPath + "RCOV\Banusi.txt"
                     PathW2 = オープン.DenPath + "Den\" & Microsoft.VisualBasic.Left(InFile, 4) & "\" & InFile & "BN.txt"
                     If System.IO.File.Exists(PathW) = True Then
                         System.IO.File.Copy(PathW, PathW2, True)

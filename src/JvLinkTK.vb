@@ -34,11 +34,11 @@ Public Class JvLinkTK
 
         Row = 0
 
-        ' Both SE.txt and RA.txt must exist under Tcov, while UM.txt is optional.
-        If System.IO.File.Exists(オープン.DenPath + "\Tcov\SE.txt") And System.IO.File.Exists(オープン.DenPath + "\Tcov\RA.txt") Then
+        ' Both SE.txt and RA.txt must exist under TCOV, while UM.txt is optional.
+        If System.IO.File.Exists(オープン.DenPath + "\TCOV\SE.txt") And System.IO.File.Exists(オープン.DenPath + "\TCOV\RA.txt") Then
             frmMain.ToolStripStatusLabel3.Text = "SE.txt 読込中"
             frmMain.ToolStripStatusLabel4.Text = "データ変換中"
-            Dim Sr As New System.IO.StreamReader(オープン.DenPath + "\Tcov\SE.txt", System.Text.Encoding.Default)
+            Dim Sr As New System.IO.StreamReader(オープン.DenPath + "\TCOV\SE.txt", System.Text.Encoding.Default)
             Dim Str As String = ""
             Do Until Sr.EndOfStream = True
                 Str = Sr.ReadLine
@@ -58,7 +58,7 @@ Public Class JvLinkTK
             Sr.Close()
             frmMain.ToolStripStatusLabel3.Text = "RA.txt 読込中"
             ReDim RA(0)
-            Sr = New System.IO.StreamReader(オープン.DenPath + "\Tcov\RA.txt", System.Text.Encoding.Default)
+            Sr = New System.IO.StreamReader(オープン.DenPath + "\TCOV\RA.txt", System.Text.Encoding.Default)
             Str = ""
             Row = 0
             Do Until Sr.EndOfStream = True
@@ -77,9 +77,9 @@ Public Class JvLinkTK
             Sr.Close()
 
             ReDim UM(0)
-            If System.IO.File.Exists(オープン.DenPath + "\Tcov\UM.txt") Then
+            If System.IO.File.Exists(オープン.DenPath + "\TCOV\UM.txt") Then
                 frmMain.ToolStripStatusLabel3.Text = "UM.txt 読込中"
-                Sr = New System.IO.StreamReader(オープン.DenPath + "\Tcov\UM.txt", System.Text.Encoding.Default)
+                Sr = New System.IO.StreamReader(オープン.DenPath + "\TCOV\UM.txt", System.Text.Encoding.Default)
                 Str = ""
                 Row = 0
                 Do Until Sr.EndOfStream = True

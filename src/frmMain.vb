@@ -343,7 +343,7 @@ Public Class frmMain
         ' index clears ListView2 and reloads it from the selected meeting.
         If ListBox1.SelectedIndex <= 1 Then
             Dim tok As New vTOK
-            tok.Excel_ListView(DenPath & "TCOV\tk.txt")
+            tok.Excel_ListView(DenPath & "TCOV\TK.txt")
             tok = Nothing
         Else
             ListView2.Items.Clear()
@@ -373,7 +373,7 @@ Public Class frmMain
 
         ' The ElseIf order matters. Indices 3, 4 and 7 pick their own file suffix, and the final
         ' branch takes every other index above 1. Indices 0 and 1 load nothing here; they are
-        ' filled from tk.txt when selected in ListBox1.
+        ' filled from TK.txt when selected in ListBox1.
         If ListBox1.SelectedIndex = 3 Then
             Dim hyo As New vHyo
             hyo.Excel_ListView(path & "H1.txt")
@@ -537,7 +537,7 @@ Public Class frmMain
             jvTK = Nothing
 
             Dim tok As New vTOK
-            tok.Excel_ListView(DenPath & "TCOV\tk.txt")
+            tok.Excel_ListView(DenPath & "TCOV\TK.txt")
             tok = Nothing
 
             Dim TimeTaken As TimeSpan = Now() - tTime
@@ -590,7 +590,7 @@ Public Class frmMain
             jvTK.Jv_RACE_Uma()
             jvTK = Nothing
             Dim tok As New vTOK
-            tok.Excel_ListView(DenPath & "TCOV\tk.txt")
+            tok.Excel_ListView(DenPath & "TCOV\TK.txt")
             tok = Nothing
 
             Dim TimeTaken As TimeSpan = Now() - tTime
