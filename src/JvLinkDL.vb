@@ -32,7 +32,7 @@ Public Class JvLinkDL
         ret = Jv.JVInit(オープン.SoftID)
 
         If ret <> 0 Then
-            System.Runtime.InteropServices.Marshal.ReleaseComObject(Jv)
+            If System.Runtime.InteropServices.Marshal.IsComObject(Jv) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(Jv)
             Jv = Nothing
             frmMain.ToolStripStatusLabel4.Text = CStr(ret)
             Exit Sub
@@ -84,7 +84,7 @@ Public Class JvLinkDL
         End With
         ' Reached on every path after a successful JVInit, so the COM object is released once per
         ' call.
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(Jv)
+        If System.Runtime.InteropServices.Marshal.IsComObject(Jv) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(Jv)
         Jv = Nothing
     End Sub
 

@@ -567,7 +567,7 @@ Public Class frmMain
         objJVLink.JVSetUIProperties()
         ' This releases the JV-Link COM object as soon as the settings dialog returns, rather than
         ' leaving it to the garbage collector.
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(objJVLink)
+        If System.Runtime.InteropServices.Marshal.IsComObject(objJVLink) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(objJVLink)
         objJVLink = Nothing
     End Sub
 
