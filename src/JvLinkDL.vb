@@ -140,7 +140,7 @@ Public Class JvLinkDL
                         ' Trim(vbCrLf) strips any CR or LF characters from both ends of the copy.
                         ' buff itself stays untrimmed, so the MidB offsets used below still line
                         ' up.
-                        If buff.EndsWith(vbCrLf) Then buff2 = buff2.Trim(vbCrLf)
+                        If buff.EndsWith(vbCrLf) Then buff2 = buff2.Trim(vbCrLf.ToCharArray)
 
                         SubId = Microsoft.VisualBasic.Left(buff, 2)
                         .ToolStripStatusLabel4.Text = DataSpec & " " & SubId
@@ -423,7 +423,7 @@ L1:
             If buff4.EndsWith(vbCrLf) Then
                 ' Removes trailing CR/LF so that WriteLine ends the text with exactly one line
                 ' break.
-                buff4 = buff4.TrimEnd(vbCrLf)
+                buff4 = buff4.TrimEnd(vbCrLf.ToCharArray)
             End If
             jj = New System.IO.StreamWriter(受渡.AppPath() & "\Jvinfo.txt", False, System.Text.Encoding.Default)
             jj.WriteLine(buff4)
@@ -433,7 +433,7 @@ L1:
         If DataSpec = "TOKU" Then
             If buff4 <> "" Then
                 If buff4.EndsWith(vbCrLf) Then
-                    buff4 = buff4.TrimEnd(vbCrLf)
+                    buff4 = buff4.TrimEnd(vbCrLf.ToCharArray)
                 End If
                 jj = New System.IO.StreamWriter(オープン.DenPath & "TCOV\TK.txt", False, System.Text.Encoding.Default)
                 jj.WriteLine(buff4)
