@@ -160,7 +160,7 @@ Module オープン
         End Select
 
         ' The probe connection is released here and is not kept for later use.
-        System.Runtime.InteropServices.Marshal.ReleaseComObject(jvLink)
+        If System.Runtime.InteropServices.Marshal.IsComObject(jvLink) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(jvLink)
         jvLink = Nothing
 
         ' Shows the text for the JVRTOpen result, not for JVInit.

@@ -15,9 +15,9 @@ Public Class ConversionListTests
         Return s
     End Function
 
-    ''' <summary>Writes records as the downloads write them: each one followed by a blank line.</summary>
+    ''' <summary>Writes records as the downloads write them, one a line.</summary>
     Private Sub Download(file As String, ParamArray recs As String())
-        WriteLines(file, recs.SelectMany(Function(r) {r, ""}).ToArray())
+        WriteLines(file, recs)
     End Sub
 
     Private Function SE(race As String, horse As String) As String
