@@ -471,7 +471,7 @@ Public Class frmMain
     Private Sub 設定ファイルToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 設定ファイルToolStripMenuItem.Click
         ' Notepad opens only when the settings file exists.
         If File.Exists(AppPath() & SoftName & ".ini.config") = True Then
-            System.Diagnostics.Process.Start("Notepad", AppPath() & SoftName & ".ini.config")
+            System.Diagnostics.Process.Start("Notepad", """" & AppPath() & SoftName & ".ini.config" & """")
         End If
     End Sub
 
