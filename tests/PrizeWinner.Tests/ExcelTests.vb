@@ -47,6 +47,23 @@ Public Class ExcelTests
     End Sub
 
     <Fact>
+    Sub OldExcelSettingStartsExcelAndTakesTheRunningOne()
+        MainForm()
+        Dim root As String = NewFolders()
+        KillExcel()
+        App設定.appSettings.ExcelStart = True
+        Try
+            シートエクセル.GetExcel(オープン.xlsPath, "old.xlsx", 2)
+        Finally
+            App設定.appSettings.ExcelStart = False
+        End Try
+        Assert.True(Running())
+        Assert.Equal("old.xlsx", シートエクセル.xlApp.ActiveWorkbook.Name)
+        Assert.Equal(12, シートエクセル.xlApp.ActiveWorkbook.Worksheets.Count)
+        Assert.True(File.Exists(Path.Combine(root, "xls", "old.xlsx")))
+    End Sub
+
+    <Fact>
     Sub StartButtonStartsExcelOnlyWhenNoneRuns()
         Dim f As frmMain = MainForm()
         KillExcel()
