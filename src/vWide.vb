@@ -563,7 +563,7 @@ Public Class vWide
             Case "*****"
                 Dmy = Space(3) & "ﾄﾘｹｼ"
             Case Else
-                Dmy = StrNumber(Left(Dmy, 5), 5) & "." & Right(Dmy, 1)
+                Dmy = StrNumber(Left(Dmy, 4), 5) & "." & Right(Dmy, 1)
         End Select
         Return Dmy
     End Function
@@ -580,7 +580,7 @@ Public Class vWide
             Case "*****"
                 Dmy = Space(3) & "ﾄﾘｹｼ"
             Case Else
-                Dmy = StrNumber(Left(Dmy, 5), 5) & "." & Right(Dmy, 1)
+                Dmy = StrNumber(Left(Dmy, 4), 5) & "." & Right(Dmy, 1)
         End Select
         Return Dmy
     End Function
@@ -597,7 +597,7 @@ Public Class vWide
             Case "*****"
                 Dmy = Space(3) & "ﾄﾘｹｼ"
             Case Else
-                Dmy = StrNumber(Left(Dmy, 5), 5) & "." & Right(Dmy, 1)
+                Dmy = StrNumber(Left(Dmy, 4), 5) & "." & Right(Dmy, 1)
         End Select
         Return Dmy
     End Function
