@@ -364,7 +364,7 @@ Public Class vSanFuk
                 If cnv = 0 Then
                     SrtOdz(k, 1) = "99999.9"
                 Else
-                    SrtOdz(k, 1) = Val(zOdds(i))
+                    SrtOdz(k, 1) = Format(Val(zOdds(i)), "000000.0")
                 End If
                 SrtOdz(k, 2) = zUma1(i)
                 SrtOdz(k, 3) = zUma2(i)

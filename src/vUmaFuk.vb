@@ -359,7 +359,7 @@ skip:
                 If QOdz = 0 Then
                     SrtOdz(k, 1) = "9999.9"
                 Else
-                    SrtOdz(k, 1) = Val(zOdds(i))
+                    SrtOdz(k, 1) = Format(Val(zOdds(i)), "000000.0")
                 End If
 
                 SrtOdz(k, 2) = zUma1(i)

@@ -253,7 +253,7 @@ Public Class vWide
                     If Dmy = 0 Then
                         SrtOdz(k, 1) = "9999.9"      'ODDSÇ™0ÇÃï˚Ç‡Ç”ÇÈÇ∑ÇÈ2006.5.24
                     Else
-                        SrtOdz(k, 1) = Val(zOdds(i))
+                        SrtOdz(k, 1) = Format(Val(zOdds(i)), "000000.0")
                     End If
                     SrtOdz(k, 2) = zUma1(i)
                     SrtOdz(k, 3) = zUma2(i)
