@@ -253,7 +253,7 @@ Public Class vWide
                     If Dmy = 0 Then
                         SrtOdz(k, 1) = "9999.9"      'ODDSÇ™0ÇÃï˚Ç‡Ç”ÇÈÇ∑ÇÈ2006.5.24
                     Else
-                        SrtOdz(k, 1) = Val(zOdds(i))
+                        SrtOdz(k, 1) = Format(Val(zOdds(i)), "000000.0")
                     End If
                     SrtOdz(k, 2) = zUma1(i)
                     SrtOdz(k, 3) = zUma2(i)
@@ -563,7 +563,7 @@ Public Class vWide
             Case "*****"
                 Dmy = Space(3) & "ﾄﾘｹｼ"
             Case Else
-                Dmy = StrNumber(Left(Dmy, 5), 5) & "." & Right(Dmy, 1)
+                Dmy = StrNumber(Left(Dmy, 4), 5) & "." & Right(Dmy, 1)
         End Select
         Return Dmy
     End Function
@@ -580,7 +580,7 @@ Public Class vWide
             Case "*****"
                 Dmy = Space(3) & "ﾄﾘｹｼ"
             Case Else
-                Dmy = StrNumber(Left(Dmy, 5), 5) & "." & Right(Dmy, 1)
+                Dmy = StrNumber(Left(Dmy, 4), 5) & "." & Right(Dmy, 1)
         End Select
         Return Dmy
     End Function
@@ -597,7 +597,7 @@ Public Class vWide
             Case "*****"
                 Dmy = Space(3) & "ﾄﾘｹｼ"
             Case Else
-                Dmy = StrNumber(Left(Dmy, 5), 5) & "." & Right(Dmy, 1)
+                Dmy = StrNumber(Left(Dmy, 4), 5) & "." & Right(Dmy, 1)
         End Select
         Return Dmy
     End Function
