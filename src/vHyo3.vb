@@ -366,12 +366,12 @@ Public Class vHyo3
     Public Function HyoTotal() As String
         ' This is the first position after the vote block (51 + 102816). HyoTotalHenkan reads 11
         ' positions further on.
-        HyoTotal = Mid(JraText, 102867, 1)
+        HyoTotal = Mid(JraText, 102867, 11)
     End Function
 
     Public Function HyoTotalHenkan() As String
         '投票時取消タイプ(未使用）
-        HyoTotalHenkan = Mid(JraText, 102878, 1)
+        HyoTotalHenkan = Mid(JraText, 102878, 11)
     End Function
 
     Public Function Tan3_Uma1(ByVal No1 As Integer, ByVal No2 As Integer, ByVal No3 As Integer) As String
