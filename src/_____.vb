@@ -379,10 +379,10 @@ Module シート予想
                 HeadDen = HeadWide
                 .Range("A" & HeadDen).Value = Den.Baba
                 .Range("B" & HeadDen).Value = Den.RaceNo & "R"
-                .Range("D" & HeadDen).Value = "３連単"
-                .Range("C" & HeadDen).Value = "馬単"
-                .Range("I" & HeadDen).Value = "３連複"
-                .Range("F" & HeadDen).Value = "馬連"
+                .Range("C" & HeadDen).Value = "３連単"
+                .Range("D" & HeadDen).Value = "馬単"
+                .Range("F" & HeadDen).Value = "３連複"
+                .Range("I" & HeadDen).Value = "馬連"
                 .Range("J" & HeadDen).Value = "ワイド"
                 ' Ordered pairs of picks 1–3 against 1–4 give 9 rows in column D. Ordered triples
                 ' adding pick 5 give 27 rows in column C.
