@@ -643,6 +643,7 @@ Public Class vSei
             Case "1" : Return "逃"
             Case "2" : Return "先"
             Case "3" : Return "差"
+            Case "4" : Return "追"
             Case Else : Return "  "
         End Select
     End Function
