@@ -33,7 +33,7 @@ Public Class MeetingExportTests
                             41, "HORSE" & horse.ToString("00"), 79, "1101031" & "01001TRAINER", 289, "560   0", 297, "01001     JOCKEY", 323, "0")
         If place = 0 Then Return s
         Dim p As String = place.ToString("00")
-        Return R(555, 1, s, 325, "480+0040" & p & p & "  134" & place, 352, "01020304", 360, "00" & p & p, 391, "345", 532, "-002", 551, p & "1")
+        Return R(555, 1, s, 325, "480+0040" & p & p & "  134" & place, 352, "01020304", 360, "00" & p & p, 391, "345", 532, "-002", 551, p & (place Mod 4 + 1))
     End Function
 
     Private Shared Function Ketto(horse As Integer) As String
@@ -111,7 +111,8 @@ Public Class MeetingExportTests
             ' Horse 1: 5th, two past runs at 東京 (the latest two weeks before), value 1000 ranked 5th.
             Assert.Equal({"HORSE01", "5", "2週", "東京", "東京", "5", "1,000"}, {V(book, "1R", "C7"), V(book, "1R", "T7"), V(book, "1R", "G7"),
                          V(book, "1R", "AH7"), V(book, "1R", "BG7"), V(book, "1R", "L7"), V(book, "1R", "M7")})
-            Assert.Equal({"HORSE06", "", "東京"}, {V(book, "2R", "C7"), V(book, "2R", "T7"), V(book, "2R", "AH7")})
+            ' Horse 3 came from behind (code 4).
+            Assert.Equal({"追", "HORSE06", "", "東京"}, {V(book, "1R", "Y9"), V(book, "2R", "C7"), V(book, "2R", "T7"), V(book, "2R", "AH7")})
             ' The results row of race 1 lists the first five horses in finishing order.
             Assert.Equal({"2015/01/05", "5", "4", "1"}, {V(book, "成績", "A2"), V(book, "成績", "AA2"), V(book, "成績", "AB2"), V(book, "成績", "AE2")})
             Assert.Equal("", V(book, "成績", "A3"))
