@@ -156,25 +156,34 @@ Public Class MeetingExportTests
         End Using
     End Sub
 
+    ''' <summary>Ticks or clears ３連複 and ３連単 in the オッズ式別 list, as a click does.</summary>
+    Private Shared Sub Trios(f As frmMain, tick As Boolean)
+        f.CheckedListBox1.SelectedIndex = -1
+        For Each i As Integer In {3, 4}
+            f.CheckedListBox1.SetItemChecked(i, tick)
+            f.CheckedListBox1.SelectedIndex = i
+        Next
+    End Sub
+
     <Fact>
     Sub VotesExportWritesEveryKindWithTheChosenTrioAndTrifectaBlocks()
         Dim f As frmMain = Meeting(3)
-        f.CheckedListBox1.SelectedIndex = -1
-        For Each i As Integer In {3, 4}
-            f.CheckedListBox1.SetItemChecked(i, True)
-            f.CheckedListBox1.SelectedIndex = i
-        Next
-        Using book As XLWorkbook = Export(f, "HY")
-            For Each sheet As String In {"1R", "2R"}
-                Assert.Equal({"00000012345", "00000000088", "01", "00000000100", "05", "00000000500"},
-                             {V(book, sheet, "C3"), V(book, sheet, "V3"), V(book, sheet, "A6"), V(book, sheet, "C6"), V(book, sheet, "A10"), V(book, sheet, "C10")})
-                Assert.Equal({"1", "2", "00000000300", "00000000400", "00000000500", "02", "00000000600", "00000000700"},
-                             {V(book, sheet, "F6"), V(book, sheet, "G6"), V(book, sheet, "H6"), V(book, sheet, "L6"), V(book, sheet, "M6"),
-                              V(book, sheet, "O6"), V(book, sheet, "Q6"), V(book, sheet, "V6")})
-                ' ３連単 from H6, with its 11-digit totals.
-                Assert.Equal({"01", "02", "03", "00000000777", "00000099999", "00000000012"},
-                             {V(book, sheet, "X6"), V(book, sheet, "Y6"), V(book, sheet, "Z6"), V(book, sheet, "AA6"), V(book, sheet, "AA3"), V(book, sheet, "AA4")})
-            Next
-        End Using
+        Try
+            Trios(f, True)
+            Using book As XLWorkbook = Export(f, "HY")
+                For Each sheet As String In {"1R", "2R"}
+                    Assert.Equal({"00000012345", "00000000088", "01", "00000000100", "05", "00000000500"},
+                                 {V(book, sheet, "C3"), V(book, sheet, "V3"), V(book, sheet, "A6"), V(book, sheet, "C6"), V(book, sheet, "A10"), V(book, sheet, "C10")})
+                    Assert.Equal({"1", "2", "00000000300", "00000000400", "00000000500", "02", "00000000600", "00000000700"},
+                                 {V(book, sheet, "F6"), V(book, sheet, "G6"), V(book, sheet, "H6"), V(book, sheet, "L6"), V(book, sheet, "M6"),
+                                  V(book, sheet, "O6"), V(book, sheet, "Q6"), V(book, sheet, "V6")})
+                    ' ３連単 from H6, with its 11-digit totals.
+                    Assert.Equal({"01", "02", "03", "00000000777", "00000099999", "00000000012"},
+                                 {V(book, sheet, "X6"), V(book, sheet, "Y6"), V(book, sheet, "Z6"), V(book, sheet, "AA6"), V(book, sheet, "AA3"), V(book, sheet, "AA4")})
+                Next
+            End Using
+        Finally
+            Trios(f, False)
+        End Try
     End Sub
 End Class
