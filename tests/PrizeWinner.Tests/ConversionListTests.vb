@@ -6,19 +6,6 @@ Public Class ConversionListTests
     Const D1 As String = "2014120105", D2 As String = "2014122806", D3 As String = "2015010106"
     Const H1 As String = "2012100001", H2 As String = "2012100002", H3 As String = "2012100003"
 
-    ''' <summary>A record of len characters, blank but for the texts at their 1-based offsets.</summary>
-    Private Function Rec(len As Integer, ParamArray parts As Object()) As String
-        Dim s As String = Space(len)
-        For i As Integer = 0 To parts.Length - 1 Step 2
-            Mid(s, parts(i)) = parts(i + 1)
-        Next
-        Return s
-    End Function
-
-    ''' <summary>Writes records as the downloads write them, one a line.</summary>
-    Private Sub Download(file As String, ParamArray recs As String())
-        WriteLines(file, recs)
-    End Sub
 
     Private Function SE(race As String, horse As String) As String
         Return Rec(553, 1, "SE", 12, Left(race, 10), 26, "11", 31, horse)
@@ -34,9 +21,9 @@ Public Class ConversionListTests
 
     ''' <summary>The full SE, RA and UM dumps of a cover download into folder: races of H1, H2 and H3.</summary>
     Private Sub Dumps(folder As String)
-        Download(folder & "SE.txt", SE(D1, H1), SE(D2, H1), SE(D1, H2), SE(D3, H3))
-        Download(folder & "RA.txt", RA(D1), RA(D2), RA(D3))
-        Download(folder & "UM.txt", UM(H1), UM(H2), UM(H3))
+        WriteLines(folder & "SE.txt", SE(D1, H1), SE(D2, H1), SE(D1, H2), SE(D3, H3))
+        WriteLines(folder & "RA.txt", RA(D1), RA(D2), RA(D3))
+        WriteLines(folder & "UM.txt", UM(H1), UM(H2), UM(H3))
     End Sub
 
     ''' <summary>A special-race (TK) record: header of 655 bytes, then 300 horse blocks of 70.</summary>
@@ -67,8 +54,8 @@ Public Class ConversionListTests
         WriteLines(data & "RCOV/Chok.txt", "CH")
         WriteLines(data & "RCOV/Record.txt", "RC")
         Dim den As String = data & "Den/2015/20150105"
-        Download(den & "SE.txt", SE("2015010505", H1), SE("2015010505", H2))
-        Download(den & "RA.txt", RA("2015010505"))
+        WriteLines(den & "SE.txt", SE("2015010505", H1), SE("2015010505", H2))
+        WriteLines(den & "RA.txt", RA("2015010505"))
 
         Raise(f, "今週データ変換ToolStripMenuItem_Click")
 
@@ -86,7 +73,7 @@ Public Class ConversionListTests
         Dim f As frmMain = MainForm()
         Dim data As String = NewFolders() & "/data/TCOV/"
         Dumps(data)
-        Download(data & "TK.txt", TK("2015020105", "TOKU1", H1, H2), TK("2015020806", "TOKU2", H3))
+        WriteLines(data & "TK.txt", TK("2015020105", "TOKU1", H1, H2), TK("2015020806", "TOKU2", H3))
 
         Raise(f, "特別データ変換ToolStripMenuItem_Click")
 
@@ -117,14 +104,14 @@ Public Class ConversionListTests
         Dim f As frmMain = MainForm()
         Dim data As String = NewFolders() & "/data/"
         Dim den As String = data & "Den/2015/20150105"
-        Download(den & "RA.txt", Rec(1270, 1, "RA", 12, "2015010506", 22, "0101", 26, "11", 593, "KIMPAI", 615, "C",
+        WriteLines(den & "RA.txt", Rec(1270, 1, "RA", 12, "2015010506", 22, "0101", 26, "11", 593, "KIMPAI", 615, "C",
                                      698, "2000", 706, "11", 874, "1540", 882, "16"),
                                  Rec(1270, 1, "RA", 12, "2015010506", 22, "0101", 26, "12", 593, "JOKEN", 635, "005",
                                      698, "1200", 706, "23", 874, "1610", 882, "12"))
-        Download(den & "H1.txt", Rec(40, 1, "H1", 12, "2015010506", 22, "0101", 26, "1116"))
-        Download(den & "HR.txt", Rec(40, 1, "HR", 12, "2015010506", 22, "0101", 26, "1216"))
-        Download(den & "O1.txt", Rec(40, 1, "O1", 12, "2015010506", 22, "0101", 26, "1101051525", 36, "16"))
-        Download(data & "TCOV/TK.txt", TK("2015020105", "TOKU1", H1, H2))
+        WriteLines(den & "H1.txt", Rec(40, 1, "H1", 12, "2015010506", 22, "0101", 26, "1116"))
+        WriteLines(den & "HR.txt", Rec(40, 1, "HR", 12, "2015010506", 22, "0101", 26, "1216"))
+        WriteLines(den & "O1.txt", Rec(40, 1, "O1", 12, "2015010506", 22, "0101", 26, "1101051525", 36, "16"))
+        WriteLines(data & "TCOV/TK.txt", TK("2015020105", "TOKU1", H1, H2))
         f.NumericUpDown1.Value = 2015
         Raise(f, "ComboBox1_SelectedIndexChanged")
         f.ListBox1.SelectedIndex = 2

@@ -57,6 +57,15 @@ Friend Module Harness
             .Invoke(target, {target, EventArgs.Empty})
     End Sub
 
+    ''' <summary>A record of size spaces with each (1-based position, text) pair put in place.</summary>
+    Function Rec(size As Integer, ParamArray at As Object()) As String
+        Dim s As String = Space(size)
+        For i As Integer = 0 To at.Length - 1 Step 2
+            Mid(s, at(i)) = at(i + 1)
+        Next
+        Return s
+    End Function
+
     ''' <summary>Writes a text file in the program's encoding, one line per record.</summary>
     Sub WriteLines(file As String, ParamArray lines As String())
         Directory.CreateDirectory(Path.GetDirectoryName(file))

@@ -8,32 +8,23 @@ Imports PrizeWinner
 Public Class MeetingExportTests
     Private root As String
 
-    ''' <summary>A record of spaces with each (position, text) pair put in place.</summary>
-    Private Shared Function R(size As Integer, ParamArray f As Object()) As String
-        Dim c As Char() = Space(size).ToCharArray()
-        For i As Integer = 0 To f.Length - 1 Step 2
-            CStr(f(i + 1)).CopyTo(0, c, CInt(f(i)) - 1, CStr(f(i + 1)).Length)
-        Next
-        Return New String(c)
-    End Function
-
     ''' <summary>Race key: date, course, 回, 日 and race number, as at position 12.</summary>
     Private Shared Function Key(day8 As String, course As String, race As Integer) As String
         Return day8 & course & "0101" & race.ToString("00")
     End Function
 
     Private Shared Function RA(kubun As String, k As String) As String
-        Return R(1272, 1, "RA" & kubun, 12, k, 29, "0000TEST STAKES", 593, "TESTST", 617, "13000", 635, "005",
+        Return Rec(1272, 1, "RA" & kubun, 12, k, 29, "0000TEST STAKES", 593, "TESTST", 617, "13000", 635, "005",
                  698, "1600    10", 714, "000500000002000000013000", 874, "1005", 882, "0505", 888, "111", 970, "355471345470")
     End Function
 
     ''' <summary>A runner; place 0 is a card without results.</summary>
     Private Shared Function SE(k As String, uma As Integer, horse As Integer, place As Integer) As String
-        Dim s As String = R(555, 1, "SE" & If(place > 0, "7", "2"), 12, k, 28, uma & uma.ToString("00"), 31, Ketto(horse),
+        Dim s As String = Rec(555, 1, "SE" & If(place > 0, "7", "2"), 12, k, 28, uma & uma.ToString("00"), 31, Ketto(horse),
                             41, "HORSE" & horse.ToString("00"), 79, "1101031" & "01001TRAINER", 289, "560   0", 297, "01001     JOCKEY", 323, "0")
         If place = 0 Then Return s
         Dim p As String = place.ToString("00")
-        Return R(555, 1, s, 325, "480+0040" & p & p & "  134" & place, 352, "01020304", 360, "00" & p & p, 391, "345", 532, "-002", 551, p & (place Mod 4 + 1))
+        Return Rec(555, 1, s, 325, "480+0040" & p & p & "  134" & place, 352, "01020304", 360, "00" & p & p, 391, "345", 532, "-002", 551, p & (place Mod 4 + 1))
     End Function
 
     Private Shared Function Ketto(horse As Integer) As String
@@ -42,23 +33,23 @@ Public Class MeetingExportTests
 
     ''' <summary>Two runs, flat prize 6000 * horse: a value of 1000 * horse at age 3.</summary>
     Private Shared Function UM(horse As Integer) As String
-        Return R(1575, 1, "UM1", 12, Ketto(horse), 39, "20120301HORSE" & horse.ToString("00"), 213, "SIRE", 257, "DAM", 389, "DAMSIRE",
+        Return Rec(1575, 1, "UM1", 12, Ketto(horse), 39, "20120301HORSE" & horse.ToString("00"), 213, "SIRE", 257, "DAM", 389, "DAMSIRE",
                  1057, (6000 * horse).ToString("000000000"), 1075, "001001000000000000", 1561, "001001000000")
     End Function
 
     ''' <summary>Votes: win for five horses, one entry of each other kind, and the totals.</summary>
     Private Shared Function H1(k As String) As String
-        Dim s As String = R(28954, 1, "H17", 12, k, 28, "0505", 32, "7777777", 924, "12" & "00000000300" & "01",
+        Dim s As String = Rec(28954, 1, "H17", 12, k, 28, "0505", 32, "7777777", 924, "12" & "00000000300" & "01",
                             1464, "0102" & "00000000400" & "001", 4218, "0102" & "00000000500" & "001", 6972, "0201" & "00000000600" & "001",
                             12480, "010203" & "00000000700" & "001", 28800, "00000012345", 28866, "00000000088")
         For n As Integer = 1 To 5
-            s = R(28954, 1, s, 69 + n * 15, n.ToString("00") & (100 * n).ToString("00000000000") & n.ToString("00"))
+            s = Rec(28954, 1, s, 69 + n * 15, n.ToString("00") & (100 * n).ToString("00000000000") & n.ToString("00"))
         Next
         Return s
     End Function
 
     Private Shared Function H6(k As String) As String
-        Return R(102890, 1, "H67", 12, k, 28, "0505", 32, "7", 51, "010203" & "00000000777" & "0001", 102867, "00000099999" & "00000000012")
+        Return Rec(102890, 1, "H67", 12, k, 28, "0505", 32, "7", 51, "010203" & "00000000777" & "0001", 102867, "00000099999" & "00000000012")
     End Function
 
     ''' <summary>Writes the meeting, lists it as the program does and picks the export.</summary>
@@ -79,7 +70,7 @@ Public Class MeetingExportTests
         WriteLines(den & "SE.jra", runs.ToArray())
         WriteLines(den & "RA.jra", races.ToArray())
         WriteLines(den & "UM.jra", horses.ToArray())
-        WriteLines(den & "RC.txt", R(500, 1, "RC1", 12, "120131222", 21, "06", 29, "0000", 96, "1600102" & "1321", 120, "RECORD", 198, "570", 206, "ACE"))
+        WriteLines(den & "RC.txt", Rec(500, 1, "RC1", 12, "120131222", 21, "06", 29, "0000", 96, "1600102" & "1321", 120, "RECORD", 198, "570", 206, "ACE"))
         WriteLines(den & "H1.txt", H1(Key("20150105", "06", 1)), H1(Key("20150105", "06", 2)))
         WriteLines(den & "H6.txt", H6(Key("20150105", "06", 1)), H6(Key("20150105", "06", 2)))
 

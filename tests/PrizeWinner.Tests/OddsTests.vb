@@ -3,15 +3,6 @@ Imports PrizeWinner
 
 ''' <summary>確定オッズ (ListBox1 item 7): Button9 writes one workbook per race from the six odds files.</summary>
 Public Class OddsTests
-    ''' <summary>A record of spaces with each text set at its 1-based column.</summary>
-    Private Shared Function Rec(size As Integer, ParamArray at As Object()) As String
-        Dim s As Char() = Space(size).ToCharArray()
-        For i As Integer = 0 To at.Length - 1 Step 2
-            CStr(at(i + 1)).CopyTo(0, s, CInt(at(i)) - 1, CStr(at(i + 1)).Length)
-        Next
-        Return New String(s)
-    End Function
-
     ''' <summary>
     ''' Race 11 (表) or 12 (一覧: Excel keeps the other's book open under its name) at 中山 on
     ''' 2016-12-25 with 3 runners in files O1 to O6 (馬単's file has race 10 only), listed in
