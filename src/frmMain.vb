@@ -98,9 +98,9 @@ Public Class frmMain
         ' before the empty-list check below.
         Select Case ListBox1.SelectedItem.ToString
             Case "騎手"
-                Excel_Kisi(DenPath & "RCOV\kisi.txt")
+                Excel_Kisi(DenPath & "RCOV\Kisi.txt")
             Case "調教師"
-                Excel_Chok(DenPath & "RCOV\chok.txt")
+                Excel_Chok(DenPath & "RCOV\Chok.txt")
             Case "スケジュール"
                 ' The file name takes the year from NumericUpDown1, e.g. 2014 gives "YS2014.txt".
                 Excel_SCH(DenPath & "YS" & NumericUpDown1.Value & ".txt")
@@ -414,7 +414,7 @@ Public Class frmMain
 
     Private Sub 騎手過去ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 騎手過去ToolStripMenuItem.Click
         Dim mFIL As String = ""
-        Dim mDen As String = DenPath & "Den" & NumericUpDown1.Value & "\"
+        Dim mDen As String = DenPath & "Den\" & NumericUpDown1.Value & "\"
         ' This only checks that at least one *KS.txt exists; the user picks the file in the
         ' dialog.
         For Each FileGet As String In Directory.GetFiles(mDen, "*KS.txt")
@@ -436,7 +436,7 @@ Public Class frmMain
 
     Private Sub 調教師過去ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 調教師過去ToolStripMenuItem.Click
         Dim mFIL As String = ""
-        Dim mDen As String = DenPath & "Den" & NumericUpDown1.Value & "\"
+        Dim mDen As String = DenPath & "Den\" & NumericUpDown1.Value & "\"
         ' This only checks that at least one *CH.txt exists; the user picks the file in the
         ' dialog.
         For Each FileGet As String In Directory.GetFiles(mDen, "*CH.txt")
