@@ -746,9 +746,9 @@ Module シート特別
                             Next u_Count
                             ' DATA(n, 2) is earned prize per start per year of age. Example: 30000
                             ' earned in 10 starts by a horse aged 4 gives 30000 / 10 / 4 = 750.
-                            ' When Den.TrackRyaku is 障, jump earnings and starts (Total_ALL -
+                            ' When Tok.TrackRyaku is 障, jump earnings and starts (Total_ALL -
                             ' Total_Heichi) are used, otherwise flat ones.
-                            If Den.TrackRyaku = ("障") Then
+                            If Tok.TrackRyaku = ("障") Then
                                 .Cells(UmaNum + 6, 279).Value = Uma.RuikeiHonsyoSyogai
                                 .Cells(UmaNum + 6, 280).Value = Uma.RuikeiSyutokuSyogai
                                 DATA(UmaNum, 2) = intVal(Uma.RuikeiSyutokuSyogai) / (Uma.Total_ALL - Uma.Total_Heichi) / (Val(Tok.Year) - Val(Uma.BirthDateYear))
