@@ -364,7 +364,7 @@ L0:
                                     Case "BN"
                                         FilePath = オープン.DenPath & "TCOV\Banusi.txt"
                                     Case "RC"
-                                        FilePath = オープン.DenPath & "TCOV\Record.txt"
+                                        FilePath = オープン.DenPath & "TCOV\RC.txt"
                                     Case Else
                                         FilePath = ""
                                 End Select
