@@ -515,6 +515,7 @@ Namespace Microsoft.Office.Interop.Excel
         ''' <summary>Cells(row, column) counts from this range's corner; Rows(n) / Columns(n) or "5:5" / "A:A" pick whole lines.</summary>
         Default Public ReadOnly Property Item(RowIndex As Object, Optional ColumnIndex As Object = Nothing) As Range
             Get
+                If TypeOf ColumnIndex Is System.Reflection.Missing Then ColumnIndex = Nothing
                 If TypeOf RowIndex Is String AndAlso ColumnIndex Is Nothing Then Return Parse(Sheet, CStr(RowIndex))
                 Dim n As Integer = CInt(RowIndex)
                 If ColumnIndex Is Nothing Then
