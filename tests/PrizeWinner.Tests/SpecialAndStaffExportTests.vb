@@ -23,16 +23,6 @@ Public Class SpecialAndStaffExportTests
         End If
     End Sub
 
-    ''' <summary>A record of spaces with the given ASCII fields at their 1-based positions.</summary>
-    Private Shared Function Rec(size As Integer, ParamArray fields As Object()) As String
-        Dim b As New Text.StringBuilder(New String(" "c, size))
-        For k As Integer = 0 To fields.Length - 1 Step 2
-            Dim s As String = CStr(fields(k + 1))
-            b.Remove(CInt(fields(k)) - 1, s.Length).Insert(CInt(fields(k)) - 1, s)
-        Next
-        Return b.ToString()
-    End Function
-
     Private Function Data(ParamArray parts As String()) As String
         Return Path.Combine({root, "data"}.Concat(parts).ToArray())
     End Function
