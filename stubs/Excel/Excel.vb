@@ -159,14 +159,6 @@ Namespace Microsoft.Office.Interop.Excel
                 Host.WindowState = value
             End Set
         End Property
-
-        Public Sub Quit()
-            Host.Books.Clear()
-            Host.Active = Nothing
-            For Each p As Process In Process.GetProcessesByName("Excel")
-                p.Kill()
-            Next
-        End Sub
     End Class
 
     Public Class Workbooks
@@ -435,12 +427,9 @@ Namespace Microsoft.Office.Interop.Excel
     ''' <summary>Formatting that is accepted and not kept.</summary>
     Public Class Format
         Public Property ColorIndex As Object
-        Public Property Color As Object
         Public Property Size As Object
         Public Property Name As Object
-        Public Property Bold As Object
         Public Property Weight As Object
-        Public Property LineStyle As Object
     End Class
 
     Public Class Range
@@ -553,12 +542,6 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
         End Property
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return (LastRow - Row + 1) * (LastCol - Column + 1)
-            End Get
-        End Property
-
         ''' <summary>The value of the first cell; setting it fills every cell of the range.</summary>
         Public Property Value As Object
             Get
@@ -578,21 +561,6 @@ Namespace Microsoft.Office.Interop.Excel
                     Next
                 Next
             End Set
-        End Property
-
-        Public Property Value2 As Object
-            Get
-                Return Value
-            End Get
-            Set(v As Object)
-                Value = v
-            End Set
-        End Property
-
-        Public ReadOnly Property Text As String
-            Get
-                Return If(Value Is Nothing, "", CStr(Value))
-            End Get
         End Property
 
         Private Sub ClearArea(a As Integer())
@@ -616,9 +584,6 @@ Namespace Microsoft.Office.Interop.Excel
             Sheet.Activate()
         End Sub
 
-        Public Sub Merge()
-        End Sub
-
         Public ReadOnly Property Borders(Optional Index As Object = Nothing) As Format
             Get
                 Return New Format()
@@ -632,7 +597,6 @@ Namespace Microsoft.Office.Interop.Excel
         Public Property Orientation As Object
         Public Property ColumnWidth As Object
         Public Property RowHeight As Object
-        Public Property NumberFormat As Object
         Public Property NumberFormatLocal As Object
         Public Property MergeCells As Object
         Public Property WrapText As Object
