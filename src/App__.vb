@@ -7,6 +7,7 @@ Module App設定
 
 	Public Sub Confing_Open()
 		Dim SetFile As String
+		Dim sr As System.IO.FileStream = Nothing
 
 		' Created before reading, so a missing or unreadable file leaves default settings in
 		' place.
@@ -16,7 +17,7 @@ Module App設定
 		'---------------------------------------------------------------------------------------
 		SetFile = AppPath() & SoftName & ".ini.config"
 		If System.IO.File.Exists(SetFile) Then
-			Dim sr As New System.IO.FileStream(SetFile, System.IO.FileMode.Open)
+			sr = New System.IO.FileStream(SetFile, System.IO.FileMode.Open)
 			Dim serializer As New System.Xml.Serialization.XmlSerializer(GetType(SetConfing))
 			appSettings = CType(serializer.Deserialize(sr), SetConfing)
 			sr.Close()
@@ -24,8 +25,10 @@ Module App設定
 			xlsPath = chkPath(appSettings.dirXLS)
 		End If
 L0:     Exit Sub
-' Any load error is swallowed here; DenPath and xlsPath then keep their earlier values.
-L1:     Resume L0
+' Any load error is swallowed here, with the file closed; DenPath and xlsPath then keep their
+' earlier values.
+L1:     If Not sr Is Nothing Then sr.Close()
+		Resume L0
 	End Sub
 
 	Public Sub Confing_Close()

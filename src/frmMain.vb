@@ -9,10 +9,11 @@ Public Class frmMain
         If Me.WindowState = FormWindowState.Minimized Then Exit Sub
         If Me.WindowState = FormWindowState.Maximized Or Me.WindowState = FormWindowState.Minimized Then Exit Sub
 
-        ' Width is fixed and height has a floor. Setting them raises Resize again, but the second
-        ' pass finds nothing to change.
-        Me.Width = 755
-        If Me.Height < 512 Then Me.Height = 512
+        ' Width is fixed and height has a floor, in design units (6 x 12) scaled by the form's font.
+        ' Setting them raises Resize again, but the second pass finds nothing to change.
+        Dim scale As SizeF = CurrentAutoScaleDimensions
+        Me.Width = CInt(755 * scale.Width / 6)
+        If Me.Height < CInt(512 * scale.Height / 12) Then Me.Height = CInt(512 * scale.Height / 12)
 
     End Sub
 

@@ -63,8 +63,15 @@ Namespace Microsoft.Office.Interop.Excel
         Friend Shared WindowState As XlWindowState = XlWindowState.xlNormal
         Friend Shared NewBooks As Integer
 
+        ''' <summary>An Excel that still runs: one killed stays listed until it is reaped, in state Z.</summary>
         Friend Shared Function Running() As Boolean
-            Return Process.GetProcessesByName("Excel").Length > 0
+            For Each p As Process In Process.GetProcessesByName("Excel")
+                Try
+                    If Not File.ReadAllText("/proc/" & p.Id & "/stat").Contains(") Z ") Then Return True
+                Catch ex As IOException ' reaped since it was listed
+                End Try
+            Next
+            Return False
         End Function
 
         ''' <summary>Starts Excel's process and waits until it shows under its name.</summary>

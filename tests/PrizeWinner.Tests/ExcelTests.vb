@@ -68,10 +68,7 @@ Public Class ExcelTests
         Dim f As frmMain = MainForm()
         KillExcel()
         Raise(f, "Button4_Click")
-        Dim until As Date = Now.AddSeconds(10)
-        Do Until Running() OrElse Now > until
-            Threading.Thread.Sleep(100)
-        Loop
+        WaitUntil(AddressOf Running)
         Assert.Equal(1, Process.GetProcessesByName("Excel").Length)
         Raise(f, "Button4_Click")
         Threading.Thread.Sleep(1000)
@@ -93,14 +90,30 @@ Public Class ExcelTests
     End Sub
 
     <Fact>
-    Sub ExcelCheckClosesEveryExcelAndReportsItUsable()
+    Sub ExcelCheckClosesEveryExcelStartsOneAndReportsItUsable()
         MainForm()
-        Dim xls As New Excel.Application
-        Using dialog As New frmSET
-            Raise(dialog, "Button3_Click")
-            Assert.Equal("自動起動で使用できます", dialog.Button3.Text)
-            Assert.False(dialog.CheckBox2.Checked)
-        End Using
+        KillExcel()
+        ' Two Excel whose parent never reaps them: once killed, they stay listed until it ends.
+        Dim parent As Process = Process.Start("sh", "-c ""Excel & Excel & exec sleep 60""")
+        WaitUntil(Function() Process.GetProcessesByName("Excel").Length = 2)
+        ' From here on each start of Excel is counted, then handed to the stand-in.
+        Dim bin As String = NewFolders()
+        Dim was As String = Environment.GetEnvironmentVariable("PATH")
+        File.WriteAllText(Path.Combine(bin, "starts"), "")
+        Script(Path.Combine(bin, "Excel"), "echo >> " & bin & "/starts; PATH='" & was & "' exec Excel")
+        Try
+            Environment.SetEnvironmentVariable("PATH", bin & ":" & was)
+            Using dialog As New frmSET
+                Raise(dialog, "Button3_Click")
+                Assert.Equal("自動起動で使用できます", dialog.Button3.Text)
+                Assert.False(dialog.CheckBox2.Checked)
+            End Using
+        Finally
+            Environment.SetEnvironmentVariable("PATH", was)
+            parent.Kill()
+        End Try
+        Assert.Equal(1, File.ReadAllLines(Path.Combine(bin, "starts")).Length)
+        WaitUntil(Function() Not Running())
         Assert.False(Running())
     End Sub
 End Class

@@ -66,6 +66,20 @@ Friend Module Harness
         Return s
     End Function
 
+    ''' <summary>Writes an executable shell script.</summary>
+    Sub Script(file As String, body As String)
+        IO.File.WriteAllText(file, "#!/bin/sh" & vbLf & body & vbLf)
+        Process.Start("chmod", "+x " & file).WaitForExit()
+    End Sub
+
+    ''' <summary>Waits up to ten seconds for done.</summary>
+    Sub WaitUntil(done As Func(Of Boolean))
+        Dim until As Date = Now.AddSeconds(10)
+        Do Until done() OrElse Now > until
+            Threading.Thread.Sleep(100)
+        Loop
+    End Sub
+
     ''' <summary>Writes a text file in the program's encoding, one line per record.</summary>
     Sub WriteLines(file As String, ParamArray lines As String())
         Directory.CreateDirectory(Path.GetDirectoryName(file))

@@ -41,7 +41,7 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
-    Sub UnreadableOrMissingSettingsFileLeavesTheDefaults()
+    Sub UnreadableOrMissingSettingsFileLeavesTheDefaultsAndCloseWritesItAnew()
         MainForm()
         NewFolders()
         Dim kept As String = DenPath
@@ -51,6 +51,11 @@ Public Class SettingsTests
             Confing_Open()
             Assert.False(appSettings.JraTosu)
             Assert.Equal(kept, DenPath)
+            ' What is set then is written at close and read back.
+            appSettings.JraTosu = True : appSettings.dirJra = kept
+            Confing_Close()
+            Confing_Open()
+            Assert.True(appSettings.JraTosu)
             File.Delete(SetFile)
             appSettings.JraTosu = True
             Confing_Open()
@@ -99,16 +104,12 @@ Public Class SettingsTests
         Dim bin As String = NewFolders()
         Dim seen As String = Path.Combine(bin, "seen")
         Dim was As String = Environment.GetEnvironmentVariable("PATH")
-        File.WriteAllText(Path.Combine(bin, "Notepad"), "#!/bin/sh" & vbLf & "printf %s ""$*"" > " & seen & ".t && mv " & seen & ".t " & seen & vbLf)
-        Process.Start("chmod", "+x " & Path.Combine(bin, "Notepad")).WaitForExit()
+        Script(Path.Combine(bin, "Notepad"), "printf %s ""$*"" > " & seen & ".t && mv " & seen & ".t " & seen)
         Try
             Environment.SetEnvironmentVariable("PATH", bin & ":" & was)
             Confing_Close()
             Raise(f, "設定ファイルToolStripMenuItem_Click")
-            For i As Integer = 1 To 50
-                If File.Exists(seen) Then Exit For
-                Threading.Thread.Sleep(100)
-            Next
+            WaitUntil(Function() File.Exists(seen))
             Assert.Equal(SetFile, File.ReadAllText(seen))
         Finally
             Environment.SetEnvironmentVariable("PATH", was)
@@ -125,12 +126,21 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
-    Sub WindowKeepsItsWidthAndAMinimumHeight()
-        Dim f As frmMain = MainForm()
-        f.Size = New Drawing.Size(900, 300)
-        Assert.Equal(755, f.Width)
-        Assert.Equal(512, f.Height)
-        f.Height = 700
-        Assert.Equal(700, f.Height)
+    Sub ShownWindowKeepsAWidthAndAMinimumHeightThatHoldEveryControl()
+        ' A window of its own, shown as the program shows it, without Load (which runs Main).
+        Dim f As New frmMain
+        GetType(Form).GetEvent("Load").RemoveEventHandler(f, [Delegate].CreateDelegate(GetType(EventHandler), f, "frmExcel_Load"))
+        f.Show()
+        Try
+            f.Size = New Drawing.Size(300, 300)
+            Dim width As Integer = f.Width
+            For Each c As Control In f.Controls
+                Assert.True(f.ClientRectangle.Contains(c.Bounds), c.Name & " " & c.Bounds.ToString())
+            Next
+            f.Size = New Drawing.Size(2000, 700)
+            Assert.Equal(New Drawing.Size(width, 700), f.Size)
+        Finally
+            f.Dispose()
+        End Try
     End Sub
 End Class
