@@ -276,7 +276,7 @@ Public Class JvLinkRA
                             End If
                         Next
 
-                        If UM(1).Count > 0 Then
+                        If UBound(UM) > 0 AndAlso UM(1).Count > 0 Then
                             For j As Integer = UmCntStartFlag To UM(1).Count
                                 受渡.DoEvents()
                                 If StopJvFile = True Then Exit For

@@ -181,7 +181,7 @@ Public Class JvLinkTK
 
                             End If
                         Next j
-                        If UM(1).Count > 0 Then
+                        If UBound(UM) > 0 AndAlso UM(1).Count > 0 Then
                             For j As Integer = UmaCntEndFlag To UM(1).Count
                                 受渡.DoEvents()
                                 If StopJvFile = True Then Exit For

@@ -629,7 +629,6 @@ Module シート特別
                             DoEvents()
                             Sei.Jv_READ(BabaCount)
                             If Koeta = Sei.KettoNo Then
-                                Start_Count = BabaCount
                                 ' RA is read at the same index as SE. Columns 36–39 are filled
                                 ' only when both records carry the same DateBabaRace; otherwise
                                 ' they stay blank.
@@ -647,6 +646,10 @@ Module シート特別
                                         Exit For
                                     End If
                                 End If
+                                ' Only a row that is taken becomes the next runner's start, so a
+                                ' horse listed again later (entered for two races) does not skip
+                                ' the runners between.
+                                Start_Count = BabaCount
                                 '前日との日数をセルに書き込む
                                 If ChokC_Count = 0 Then
                                     ' The first race found is measured by Lotetion against today's

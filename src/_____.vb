@@ -283,7 +283,7 @@ Module シート予想
                     ' Popularity, odds and finishing order are written only when DataKubun is "7".
                     ' A Batai of "000" writes the scratch mark instead.
                     If Den.DataKubun = "7" Then                                             ' データー区分が7のとき
-                        If Sei.Batai = "000" Then                                           ' 取り消し
+                        If Sei.Batai = Space(3) Then                                        ' 取り消し
                             .Range("K" & i + 6).Value = "  ﾄﾘｹｼ"                            ' 取り消しの意味
                         Else
                             .Range("D" & i + 6).Value = Sei.Ninki                           ' 人気正式表示
@@ -348,9 +348,9 @@ Module シート予想
                     Next k
                 End If
 
-                ' A horse without a value gets the runner count as rank, unpadded, and no horse
-                ' number in column 3.
-                If PrizeN = 0 Then
+                ' A horse without a value (0, or no starts: 0 / 0) gets the runner count as rank,
+                ' unpadded, and no horse number in column 3.
+                If Not (PrizeN > 0) Then
                     Win5Info(n, 1) = Tousu.ToString
                 Else
                     Flag = True
@@ -370,8 +370,8 @@ Module シート予想
             ' combinations are written.
             If Flag = True Then
                 Dim SortSyoki As Sort = New Sort
-                ' The loops below take rows 1 to 5 of Win5Info after this call as the picks, so
-                ' the race needs at least five runners or the reads run past the array.
+                ' The loops below take rows 1 to 5 of Win5Info after this call as the picks, or
+                ' as many rows as there are runners.
                 SortSyoki.Sort_Min(Win5Info, Tousu, 1, 3) : SortSyoki = Nothing
                 ' One blank row is left between the last runner row (runner count plus 6) and the
                 ' combination headings.
@@ -386,13 +386,13 @@ Module シート予想
                 .Range("J" & HeadDen).Value = "ワイド"
                 ' Ordered pairs of picks 1–3 against 1–4 give 9 rows in column D. Ordered triples
                 ' adding pick 5 give 27 rows in column C.
-                For n = 1 To 3                                                             ' 今回は単複ボックス
-                    For k = 1 To 4
+                For n = 1 To Math.Min(3, Tousu)                                            ' 今回は単複ボックス
+                    For k = 1 To Math.Min(4, Tousu)
                         If n <> k Then
                             HeadWide += 1
                             .Range("D" & HeadWide).Value = "  " & Win5Info(n, 3) & "-" & Win5Info(k, 3)
                         End If
-                        For l = 1 To 5
+                        For l = 1 To Math.Min(5, Tousu)
                             If n <> k And n <> l And k <> l Then                   ' 着順指定
                                 HeadDen += 1
                                 .Range("C" & HeadDen).Value = "  " & Win5Info(n, 3) & "-" & Win5Info(k, 3) & "-" & Win5Info(l, 3)
@@ -404,13 +404,13 @@ Module シート予想
                 HeadDen = 8 + Tousu : HeadWide = HeadDen
                 ' Pairs with n below k give 6 rows in column I. Triples in rising order give the
                 ' 10 sets of three among picks 1 to 5 in column F.
-                For n = 1 To 3                                                             ' 今回は９ワイド
-                    For k = 1 To 4
+                For n = 1 To Math.Min(3, Tousu)                                            ' 今回は９ワイド
+                    For k = 1 To Math.Min(4, Tousu)
                         If n < k Then
                             HeadWide += 1
                             .Range("I" & HeadWide).Value = "  " & Win5Info(n, 3) & "-" & Win5Info(k, 3)
                         End If
-                        For l = 1 To 5
+                        For l = 1 To Math.Min(5, Tousu)
                             If n < k And n < l And k < l Then                   ' 着順指定
                                 HeadDen += 1
                                 .Range("F" & HeadDen).Value = "  " & Win5Info(n, 3) & "-" & Win5Info(k, 3) & "-" & Win5Info(l, 3)

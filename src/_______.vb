@@ -560,7 +560,7 @@ Module シートレース
                     If Den.DataKubun = "7" Then
                         ' A body weight of "000" writes only the marker in K, and the horse's
                         ' result cells and list row stay empty.
-                        If Sei.Batai = "000" Then
+                        If Sei.Batai = Space(3) Then
                             .Range("K" & CStr(Wak + 6)).Value = "  ﾄﾘｹｼ"
                         Else
                             .Range("H" & CStr(Wak + 6)).Value = Sei.Batai
@@ -877,8 +877,8 @@ Module シートレース
                 .Range("X" & CStr(RaceNo + 1)).Value = xlListData(1, 15)
                 .Range("Y" & CStr(RaceNo + 1)).Value = xlListData(1, 11)
                 .Range("Z" & CStr(RaceNo + 1)).Value = xlListData(1, 10)
-                ' This reads list rows 1 to 5, so a Tos below 5 takes the index out of range.
-                For DM_WakNo = 1 To 5
+                ' List rows 1 to 5, or as many as there are runners.
+                For DM_WakNo = 1 To Math.Min(5, Tos)
                     ' Runner blocks are 17 columns wide from column 32 (DM_WakNo*17+15), matching
                     ' the headers in Sheet_Seiseki. The first five horse numbers go to AA:AE,
                     ' columns 27 to 31.

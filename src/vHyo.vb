@@ -59,6 +59,7 @@ Public Class vHyo
         ' Without a loaded file, the slices and JraText keep the previous race's values.
         If JraFile = True Then
             JraText = strData(Index)
+            t = intVal(Tosu())
 
             ' The bet blocks sit back to back: each start is the previous start plus its length,
             ' and 12480 + 16320 = 28800 is where HyoTotal begins. Each length is entry count times
@@ -103,7 +104,7 @@ Public Class vHyo
                 JraText = strOpen.ReadLine
                 If JraText.Trim <> "" Then
                     ' Each line becomes JraText before the accessors run, so Baba, RaceNo, Date8
-                    ' and the rest read that line. t is set here for Wakjun.
+                    ' and the rest read that line. t is set here and in Jv_READ for Wakjun.
                     t = Tosu()
                     .Items.Add(Baba)
                     ' ix counts only added items, because blank lines are skipped, so it stays
@@ -565,8 +566,9 @@ Public Class vHyo
         Dim a As Integer
         Dim n As Integer
         Dim t As Integer = 8
-        ' Me.t is the runner count taken from Tosu in Excel_ListView, and the local t is the fixed
-        ' bracket count 8. With up to 8 runners, the bracket number equals the horse number.
+        ' Me.t is the runner count taken from Tosu in Jv_READ or Excel_ListView, and the local t is
+        ' the fixed bracket count 8. With up to 8 runners, the bracket number equals the horse
+        ' number.
         If Me.t <= t Then
             Wakjun = No1
         Else

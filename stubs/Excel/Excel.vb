@@ -1,8 +1,9 @@
 ' Stand-in for Microsoft Excel's COM object model (Microsoft.Office.Interop.Excel), a host
 ' program that cannot run here. It keeps in memory what the program writes (workbooks, sheets,
-' cell values), accepts formatting without keeping it, and saves and opens real workbook files
-' through ClosedXML. Every Application object is a view of the one running Excel; while it runs,
-' a process named Excel exists (started through the Excel script in stubs/programs, found on PATH).
+' cell values, fill colours), accepts other formatting without keeping it, and saves and opens
+' real workbook files through ClosedXML. Every Application object is a view of the one running
+' Excel; while it runs, a process named Excel exists (started through the Excel script in
+' stubs/programs, found on PATH).
 Imports System.IO
 Imports ClosedXML.Excel
 
@@ -267,6 +268,10 @@ Namespace Microsoft.Office.Interop.Excel
                             cell.SetValue(CStr(v))
                         End If
                     Next
+                    ' ColorIndex n is the file's indexed colour n + 7 (indexes 0 to 7 repeat the basics).
+                    For Each kv In sheet.Fills
+                        ws.Cell(CInt(kv.Key >> 14), CInt(kv.Key And &H3FFF)).Style.Fill.BackgroundColor = XLColor.FromIndex(kv.Value + 7)
+                    Next
                 Next
                 file.SaveAs(Filename)
             End Using
@@ -354,6 +359,8 @@ Namespace Microsoft.Office.Interop.Excel
         Friend ReadOnly Owner As Sheets
         ''' <summary>Cell values keyed by row * 16384 + column.</summary>
         Friend ReadOnly Values As New Dictionary(Of Long, Object)
+        ''' <summary>Cell fill colours (Excel's ColorIndex), keyed as Values.</summary>
+        Friend ReadOnly Fills As New Dictionary(Of Long, Integer)
 
         Friend Sub New(parent As Sheets, sheetName As String)
             Owner = parent
@@ -429,6 +436,28 @@ Namespace Microsoft.Office.Interop.Excel
                 Owner.List.Add(Me)
             End If
         End Sub
+    End Class
+
+    ''' <summary>A range's fill colour, kept for each cell of an area of up to 100,000 cells (not for whole sheets).</summary>
+    Public Class Interior
+        Private ReadOnly Owner As Range
+
+        Friend Sub New(cells As Range)
+            Owner = cells
+        End Sub
+
+        Public WriteOnly Property ColorIndex As Object
+            Set(value As Object)
+                For Each a As Integer() In Owner.Areas
+                    If CLng(a(2) - a(0) + 1) * (a(3) - a(1) + 1) > 100000 Then Continue For
+                    For r As Integer = a(0) To a(2)
+                        For c As Integer = a(1) To a(3)
+                            Owner.Sheet.Fills((CLng(r) << 14) Or c) = CInt(value)
+                        Next
+                    Next
+                Next
+            End Set
+        End Property
     End Class
 
     ''' <summary>Formatting that is accepted and not kept.</summary>
@@ -598,7 +627,11 @@ Namespace Microsoft.Office.Interop.Excel
         End Property
 
         Public ReadOnly Property Font As New Format()
-        Public ReadOnly Property Interior As New Format()
+        Public ReadOnly Property Interior As Interior
+            Get
+                Return New Interior(Me)
+            End Get
+        End Property
         Public Property HorizontalAlignment As Object
         Public Property VerticalAlignment As Object
         Public Property Orientation As Object

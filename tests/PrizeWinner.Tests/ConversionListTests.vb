@@ -85,6 +85,29 @@ Public Class ConversionListTests
     End Sub
 
     <Fact>
+    Sub BothConversionsWithoutUmTxtWriteTheCardsWithNoHorseRecords()
+        Dim f As frmMain = MainForm()
+        Dim data As String = NewFolders() & "/data/"
+        For Each cover As String In {"RCOV/", "TCOV/"}
+            Dumps(data & cover)
+            File.Delete(data & cover & "UM.txt")
+        Next
+        WriteLines(data & "RCOV/20150105.jra", "20150105")
+        Dim den As String = data & "Den/2015/20150105"
+        WriteLines(den & "SE.txt", SE("2015010505", H1))
+        WriteLines(data & "TCOV/TK.txt", TK("2015020105", "TOKU1", H1))
+
+        Raise(f, "今週データ変換ToolStripMenuItem_Click")
+        Raise(f, "特別データ変換ToolStripMenuItem_Click")
+
+        For Each card As String In {den, data & "TCOV/"}
+            Assert.Equal({SE(D1, H1), SE(D2, H1)}, File.ReadAllLines(card & "SE.jra"))
+            Assert.Equal({RA(D1), RA(D2)}, File.ReadAllLines(card & "RA.jra"))
+            Assert.Empty(File.ReadAllLines(card & "UM.jra"))
+        Next
+    End Sub
+
+    <Fact>
     Sub YearAndMonthBoxesListTheMeetingsOfThatMonthOrAll()
         Dim f As frmMain = MainForm()
         Dim den As String = NewFolders() & "/data/Den/2015/"

@@ -41,6 +41,12 @@ Friend Module Harness
 
     ''' <summary>New empty data and workbook folders, set as the settings dialog sets them.</summary>
     Function NewFolders() As String
+        ' Books left open by an earlier test would be taken again under their old paths.
+        If Process.GetProcessesByName("Excel").Length > 0 Then
+            For Each b As Microsoft.Office.Interop.Excel.Workbook In New Microsoft.Office.Interop.Excel.Application().Workbooks
+                b.Close()
+            Next
+        End If
         Dim root As String = Path.Combine(Path.GetTempPath(), "pw-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(root)
         オープン.DenPath = root & "/data\"

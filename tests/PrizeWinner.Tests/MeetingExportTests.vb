@@ -13,9 +13,10 @@ Public Class MeetingExportTests
         Return day8 & course & "0101" & race.ToString("00")
     End Function
 
-    Private Shared Function RA(kubun As String, k As String) As String
+    Private Shared Function RA(kubun As String, k As String, Optional runners As Integer = 5) As String
         Return Rec(1272, 1, "RA" & kubun, 12, k, 29, "0000TEST STAKES", 593, "TESTST", 617, "13000", 635, "005",
-                 698, "1600    10", 714, "000500000002000000013000", 874, "1005", 882, "0505", 888, "111", 970, "355471345470")
+                 698, "1600    10", 714, "000500000002000000013000", 874, "1005", 882, runners.ToString("00") & runners.ToString("00"),
+                 888, "111", 970, "355471345470")
     End Function
 
     ''' <summary>A runner; place 0 is a card without results.</summary>
@@ -37,10 +38,10 @@ Public Class MeetingExportTests
                  1057, (6000 * horse).ToString("000000000"), 1075, "001001000000000000", 1561, "001001000000")
     End Function
 
-    ''' <summary>Votes: win for five horses, one entry of each other kind, and the totals.</summary>
+    ''' <summary>Votes of ten runners: win for five horses, pairs 1-2 and 1-10, one entry of each other kind, and the totals.</summary>
     Private Shared Function H1(k As String) As String
-        Dim s As String = Rec(28954, 1, "H17", 12, k, 28, "0505", 32, "7777777", 924, "12" & "00000000300" & "01",
-                            1464, "0102" & "00000000400" & "001", 4218, "0102" & "00000000500" & "001", 6972, "0201" & "00000000600" & "001",
+        Dim s As String = Rec(28954, 1, "H17", 12, k, 28, "1010", 32, "7777777", 924, "12" & "00000000300" & "01",
+                            1464, "0102" & "00000000400" & "001" & "0110" & "00000000900" & "002", 4218, "0102" & "00000000500" & "001", 6972, "0201" & "00000000600" & "001",
                             12480, "010203" & "00000000700" & "001", 28800, "00000012345", 28866, "00000000088")
         For n As Integer = 1 To 5
             s = Rec(28954, 1, s, 69 + n * 15, n.ToString("00") & (100 * n).ToString("00000000000") & n.ToString("00"))
@@ -52,16 +53,25 @@ Public Class MeetingExportTests
         Return Rec(102890, 1, "H67", 12, k, 28, "0505", 32, "7", 51, "010203" & "00000000777" & "0001", 102867, "00000099999" & "00000000012")
     End Function
 
-    ''' <summary>Writes the meeting, lists it as the program does and picks the export.</summary>
-    Private Function Meeting(item As Integer) As frmMain
+    ''' <summary>
+    ''' Writes the meeting, lists it as the program does and picks the export. With fewer than five
+    ''' runners in race 1 (horses finishing in reverse order), its first is a scratched debut horse.
+    ''' </summary>
+    Private Function Meeting(item As Integer, Optional count As Integer = 5) As frmMain
         Dim f As frmMain = MainForm()
         root = NewFolders()
         Dim den As String = Path.Combine(root, "data", "Den", "2015", "20150105")
         Dim past1 As String = Key("20141220", "05", 11), past2 As String = Key("20141130", "05", 11)
-        WriteLines(den & "RA.txt", RA("7", Key("20150105", "06", 1)), RA("2", Key("20150105", "06", 2)))
+        WriteLines(den & "RA.txt", RA("7", Key("20150105", "06", 1), count), RA("2", Key("20150105", "06", 2)))
         Dim runners As New List(Of String), runs As New List(Of String), races As New List(Of String), horses As New List(Of String)
         For n As Integer = 1 To 10
-            runners.Add(If(n <= 5, SE(Key("20150105", "06", 1), n, n, 6 - n), SE(Key("20150105", "06", 2), n - 5, n, 0)))
+            If n > count AndAlso n <= 5 Then Continue For
+            If n = 1 AndAlso count < 5 Then
+                runners.Add(Rec(555, 1, SE(Key("20150105", "06", 1), n, n, 0), 1, "SE7", 325, "000"))
+                horses.Add(Rec(1575, 1, "UM1", 12, Ketto(n), 39, "20120301HORSE" & n.ToString("00")))
+                Continue For
+            End If
+            runners.Add(If(n <= 5, SE(Key("20150105", "06", 1), n, n, count + 1 - n), SE(Key("20150105", "06", 2), n - 5, n, 0)))
             horses.Add(UM(n))
             If n <= 6 Then runs.Add(SE(past1, n, n, n)) : races.Add(RA("7", past1))
             If n = 1 Then runs.Add(SE(past2, 3, n, 2)) : races.Add(RA("7", past2))
@@ -111,6 +121,15 @@ Public Class MeetingExportTests
     End Sub
 
     <Fact>
+    Sub RaceExportOfFourRunnersMarksTheScratchedHorseAndListsTheOthersInTheResultsRow()
+        Using book As XLWorkbook = Export(Meeting(2, 4), "RA")
+            Assert.Equal({"  ﾄﾘｹｼ", "", "HORSE04", "1"}, {V(book, "1R", "K7"), V(book, "1R", "T7"), V(book, "1R", "C10"), V(book, "1R", "T10")})
+            ' Four rows in finishing order, the scratched horse's empty one first.
+            Assert.Equal({"", "4", "3", "2", ""}, {V(book, "成績", "AA2"), V(book, "成績", "AB2"), V(book, "成績", "AC2"), V(book, "成績", "AD2"), V(book, "成績", "AE2")})
+        End Using
+    End Sub
+
+    <Fact>
     Sub HorseRecordExportListsEveryPastRunOfEachRunner()
         Using book As XLWorkbook = Export(Meeting(5), "UM")
             Assert.Equal({"中山", "15年01月05日", "HORSE01", "1,000", "5", "5"}, {V(book, "1R", "C1"), V(book, "1R", "E1"), V(book, "1R", "E7"),
@@ -119,6 +138,13 @@ Public Class MeetingExportTests
             Assert.Equal({"HORSE01", "2", "2014/12/20", "2週", "TESTST", "2014/11/30", "2週"}, {V(book, "1R", "A14"), V(book, "1R", "N14"),
                          V(book, "1R", "A16"), V(book, "1R", "B16"), V(book, "1R", "E16"), V(book, "1R", "A17"), V(book, "1R", "B17")})
             Assert.Equal({"HORSE06", "2014/12/20"}, {V(book, "2R", "E7"), V(book, "2R", "A16")})
+        End Using
+    End Sub
+
+    <Fact>
+    Sub HorseRecordExportMarksTheScratchedHorse()
+        Using book As XLWorkbook = Export(Meeting(5, 4), "UM")
+            Assert.Equal({"  ﾄﾘｹｼ", "", "HORSE04", "1"}, {V(book, "1R", "M7"), V(book, "1R", "J7"), V(book, "1R", "E10"), V(book, "1R", "M10")})
         End Using
     End Sub
 
@@ -147,6 +173,15 @@ Public Class MeetingExportTests
         End Using
     End Sub
 
+    <Fact>
+    Sub PrizeForecastOfFourRunnersLeavesTheScratchedDebutHorseOutOfThePicks()
+        Using book As XLWorkbook = Export(Meeting(11, 4), "PW")
+            Assert.Equal({"  ﾄﾘｹｼ", "", "", ""}, {V(book, "1R", "K7"), V(book, "1R", "E7"), V(book, "1R", "Q7"), V(book, "1R", "H7")})
+            Assert.Equal({"  04-03-02", "  04-03", "  04-03-02", "  04-03"},
+                         {V(book, "1R", "C13"), V(book, "1R", "D13"), V(book, "1R", "F13"), V(book, "1R", "I13")})
+        End Using
+    End Sub
+
     ''' <summary>Ticks or clears ３連複 and ３連単 in the オッズ式別 list, as a click does.</summary>
     Private Shared Sub Trios(f As frmMain, tick As Boolean)
         f.CheckedListBox1.SelectedIndex = -1
@@ -168,6 +203,9 @@ Public Class MeetingExportTests
                     Assert.Equal({"1", "2", "00000000300", "00000000400", "00000000500", "02", "00000000600", "00000000700"},
                                  {V(book, sheet, "F6"), V(book, sheet, "G6"), V(book, sheet, "H6"), V(book, sheet, "L6"), V(book, sheet, "M6"),
                                   V(book, sheet, "O6"), V(book, sheet, "Q6"), V(book, sheet, "V6")})
+                    ' Pair 1-10 of ten runners: horse 10 is in bracket 8, coloured as such (the file's index is ColorIndex + 7).
+                    Assert.Equal({"1", "10", "00000000900"}, {V(book, sheet, "J7"), V(book, sheet, "K7"), V(book, sheet, "L7")})
+                    Assert.Equal({Sheet_Color(1), Sheet_Color(8)}, {"J7", "K7"}.Select(Function(c) book.Worksheet(sheet).Cell(c).Style.Fill.BackgroundColor.Indexed - 7))
                     ' ３連単 from H6, with its 11-digit totals.
                     Assert.Equal({"01", "02", "03", "00000000777", "00000099999", "00000000012"},
                                  {V(book, sheet, "X6"), V(book, sheet, "Y6"), V(book, sheet, "Z6"), V(book, sheet, "AA6"), V(book, sheet, "AA3"), V(book, sheet, "AA4")})

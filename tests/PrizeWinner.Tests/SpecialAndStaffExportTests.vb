@@ -1,6 +1,5 @@
 Imports ClosedXML.Excel
 Imports PrizeWinner
-Imports Microsoft.Office.Interop
 
 ''' <summary>
 ''' 特別レース, 特別馬毎成績, 払戻, 調教師, 騎手, スケジュール and the past jockey and trainer menus,
@@ -15,12 +14,6 @@ Public Class SpecialAndStaffExportTests
         root = NewFolders()
         ' AppPath() is xunit's shadow-copy folder: the workbook shipped beside the exe goes there anew.
         File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PrizeWinner.xlsm"), AppPath() & "PrizeWinner.xlsm", True)
-        ' Books left open by an earlier test would be taken again under their old paths.
-        If Process.GetProcessesByName("Excel").Length > 0 Then
-            For Each b As Excel.Workbook In New Excel.Application().Workbooks
-                b.Close()
-            Next
-        End If
     End Sub
 
     Private Function Data(ParamArray parts As String()) As String
@@ -32,21 +25,28 @@ Public Class SpecialAndStaffExportTests
     End Function
 
     ''' <summary>
-    ''' One special race at 中山 (芝 2000, one runner) whose only past run was a jump race, with its
-    ''' RA, SE, UM and course record, listed in ListView2 from TK.txt as the special-race list does.
+    ''' One special race at 中山 (芝 2000) whose runners' past runs, each "horse digit, date", were
+    ''' jump races, with their RA, SE, UM and course record, listed in ListView2 from TK.txt as the
+    ''' special-race list does.
     ''' </summary>
-    Private Sub SpecialRace(item As Integer)
-        WriteLines(Data("TCOV", "TK.txt"), Rec(21655, 1, "TK7", 12, "20140105060101115", 29, "0123",
-                   33, "NAKAYAMA KINEN", 637, "200017", 653, "001",
-                   656, "0012010100001HORSE ONE", 707, "1101001TRAINER 550"))
-        WriteLines(Data("TCOV", "SE.jra"), Rec(553, 1, "SE7", 12, "2013122206050811101" & "2010100001",
-                   335, "01", 364, "01"))
-        WriteLines(Data("TCOV", "RA.jra"), Rec(1270, 1, "RA7", 12, "20131222060508", 26, "11",
-                   698, "3000", 706, "51", 882, "01"))
-        Dim um As String = Rec(1572, 1, "UM", 12, "2010100001", 39, "20100401", 1021, "000060000000020000",
-                               1057, "000600000000200000", 1075, "002000000008000000",
-                               1111, "002000000004000000", 1219, "000000000004000000")
-        WriteLines(Data("TCOV", "UM.jra"), um)
+    Private Sub SpecialRace(item As Integer, ParamArray runs As String())
+        Dim names As String() = {"HORSE ONE", "HORSE TWO", "HORSE THREE"}
+        Dim runners As Integer = runs.Max(Function(r) CInt(Left(r, 1)))
+        Dim tk As String = Rec(21655, 1, "TK7", 12, "20140105060101115", 29, "0123",
+                               33, "NAKAYAMA KINEN", 637, "200017", 653, runners.ToString("000"))
+        Dim horses As New List(Of String)
+        For n As Integer = 1 To runners
+            tk = Rec(21655, 1, tk, 586 + 70 * n, n.ToString("000") & "201010000" & n & names(n - 1), 637 + 70 * n, "1101001TRAINER 550")
+            horses.Add(Rec(1572, 1, "UM", 12, "201010000" & n, 39, "20100401", 1021, "000060000000020000",
+                           1057, "000600000000200000", 1075, "002000000008000000",
+                           1111, "002000000004000000", 1219, "000000000004000000"))
+        Next
+        WriteLines(Data("TCOV", "TK.txt"), tk)
+        WriteLines(Data("TCOV", "SE.jra"), runs.Select(Function(r) Rec(553, 1, "SE7", 12, Mid(r, 2) & "06050811101" & "201010000" & Left(r, 1),
+                   335, "01", 364, "01")).ToArray())
+        WriteLines(Data("TCOV", "RA.jra"), runs.Select(Function(r) Rec(1270, 1, "RA7", 12, Mid(r, 2) & "060508", 26, "11",
+                   698, "3000", 706, "51", 882, "01")).ToArray())
+        WriteLines(Data("TCOV", "UM.jra"), horses.ToArray())
         WriteLines(Data("TCOV", "RC.txt"), Rec(499, 1, "RC", 13, "20091227", 21, "06", 96, "2000172", 103, "2002"))
         f.ListBox1.SelectedIndex = item
         Call New vTOK().Excel_ListView(DenPath & "TCOV\TK.txt")
@@ -54,7 +54,7 @@ Public Class SpecialAndStaffExportTests
 
     <Fact>
     Sub SpecialRaceSheetRatesPrizeByTheRaceTrackNotThePastRun()
-        SpecialRace(0)
+        SpecialRace(0, "120131222")
         Raise(f, "Button9_Click")
         Assert.False(f.ListView2.Items(0).Checked)
         Using book As New XLWorkbook(Path.Combine(root, "xls", "2014", "20140105中山RA.xlsx"))
@@ -73,8 +73,19 @@ Public Class SpecialAndStaffExportTests
     End Sub
 
     <Fact>
+    Sub SpecialRaceSheetFindsThePastRunsOfEachRunnerAfterOneEnteredInTwoRaces()
+        ' Horse 2's two runs, newest first, stand again after horse 3's (its entry in another race).
+        SpecialRace(0, "120131222", "220131222", "220131124", "320131222", "220131222", "220131124")
+        Raise(f, "Button9_Click")
+        Using book As New XLWorkbook(Path.Combine(root, "xls", "2014", "20140105中山RA.xlsx"))
+            Assert.Equal({"HORSE TWO", "中山", "中山", ""}, {"C8", "AH8", "BG8", "CF8"}.Select(Function(c) Cell(book, "11R", c)))
+            Assert.Equal({"HORSE THREE", "中山", "2週"}, {"C9", "AH9", "G9"}.Select(Function(c) Cell(book, "11R", c)))
+        End Using
+    End Sub
+
+    <Fact>
     Sub SpecialRunnersSheetListsEachRunnersPastRuns()
-        SpecialRace(1)
+        SpecialRace(1, "120131222")
         Raise(f, "Button9_Click")
         Using book As New XLWorkbook(Path.Combine(root, "xls", "2014", "20140105中山UM.xlsx"))
             Assert.Equal("中山", Cell(book, "11R", "C1"))
