@@ -283,7 +283,7 @@ Module シート予想
                     ' Popularity, odds and finishing order are written only when DataKubun is "7".
                     ' A Batai of "000" writes the scratch mark instead.
                     If Den.DataKubun = "7" Then                                             ' データー区分が7のとき
-                        If Sei.Batai = Space(3) Then                                        ' 取り消し
+                        If Sei.Batai = "000" Then                                           ' 取り消し
                             .Range("K" & i + 6).Value = "  ﾄﾘｹｼ"                            ' 取り消しの意味
                         Else
                             .Range("D" & i + 6).Value = Sei.Ninki                           ' 人気正式表示

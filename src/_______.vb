@@ -560,7 +560,7 @@ Module シートレース
                     If Den.DataKubun = "7" Then
                         ' A body weight of "000" writes only the marker in K, and the horse's
                         ' result cells and list row stay empty.
-                        If Sei.Batai = Space(3) Then
+                        If Sei.Batai = "000" Then
                             .Range("K" & CStr(Wak + 6)).Value = "  ﾄﾘｹｼ"
                         Else
                             .Range("H" & CStr(Wak + 6)).Value = Sei.Batai

@@ -346,7 +346,7 @@ Module シート馬毎
                     ' Result columns are filled only when DataKubun is "7". A weight of "000"
                     ' writes the marker in M and leaves the other result cells empty.
                     If Den.DataKubun = "7" Then
-                        If Sei.Batai = Space(3) Then
+                        If Sei.Batai = "000" Then
                             .Range("M" & CStr(T3 + 6)).Value = "  ﾄﾘｹｼ"
                         Else
                             .Range("J" & CStr(T3 + 6)).Value = Sei.Batai

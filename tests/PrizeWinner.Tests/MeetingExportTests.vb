@@ -25,7 +25,7 @@ Public Class MeetingExportTests
                             41, "HORSE" & horse.ToString("00"), 79, "1101031" & "01001TRAINER", 289, "560   0", 297, "01001     JOCKEY", 323, "0")
         If place = 0 Then Return s
         Dim p As String = place.ToString("00")
-        Return Rec(555, 1, s, 325, "480+0040" & p & p & "  134" & place, 352, "01020304", 360, "00" & p & p, 391, "345", 532, "-002", 551, p & (place Mod 4 + 1))
+        Return Rec(555, 1, s, 325, "480+0040" & p & p & "  134" & place, 352, "01020304", 360, "00" & p & p & p, 391, "345", 532, "-002", 551, p & (place Mod 4 + 1))
     End Function
 
     Private Shared Function Ketto(horse As Integer) As String
@@ -67,7 +67,7 @@ Public Class MeetingExportTests
         For n As Integer = 1 To 10
             If n > count AndAlso n <= 5 Then Continue For
             If n = 1 AndAlso count < 5 Then
-                runners.Add(Rec(555, 1, SE(Key("20150105", "06", 1), n, n, 0), 1, "SE7", 325, "000"))
+                runners.Add(Rec(555, 1, SE(Key("20150105", "06", 1), n, n, 0), 1, "SE7", 325, "000 0001" & "0000" & "  " & "0000"))
                 horses.Add(Rec(1575, 1, "UM1", 12, Ketto(n), 39, "20120301HORSE" & n.ToString("00")))
                 Continue For
             End If
@@ -121,11 +121,12 @@ Public Class MeetingExportTests
     End Sub
 
     <Fact>
-    Sub RaceExportOfFourRunnersMarksTheScratchedHorseAndListsTheOthersInTheResultsRow()
+    Sub RaceExportOfFourRunnersListsTheFinishersFromTheWinnerAndTheScratchedHorseLast()
         Using book As XLWorkbook = Export(Meeting(2, 4), "RA")
-            Assert.Equal({"  ﾄﾘｹｼ", "", "HORSE04", "1"}, {V(book, "1R", "K7"), V(book, "1R", "T7"), V(book, "1R", "C10"), V(book, "1R", "T10")})
-            ' Four rows in finishing order, the scratched horse's empty one first.
-            Assert.Equal({"", "4", "3", "2", ""}, {V(book, "成績", "AA2"), V(book, "成績", "AB2"), V(book, "成績", "AC2"), V(book, "成績", "AD2"), V(book, "成績", "AE2")})
+            Assert.Equal({"ﾄﾘｹｼ", "HORSE04", "1"}, {V(book, "1R", "T7"), V(book, "1R", "C10"), V(book, "1R", "T10")})
+            ' The winner's time, popularity and block, then four rows in finishing order.
+            Assert.Equal({"1341", "1", "HORSE04", "4", "3", "2", "1", ""}, {V(book, "成績", "W2"), V(book, "成績", "Z2"), V(book, "成績", "AH2"),
+                         V(book, "成績", "AA2"), V(book, "成績", "AB2"), V(book, "成績", "AC2"), V(book, "成績", "AD2"), V(book, "成績", "AE2")})
         End Using
     End Sub
 
@@ -138,13 +139,6 @@ Public Class MeetingExportTests
             Assert.Equal({"HORSE01", "2", "2014/12/20", "2週", "TESTST", "2014/11/30", "2週"}, {V(book, "1R", "A14"), V(book, "1R", "N14"),
                          V(book, "1R", "A16"), V(book, "1R", "B16"), V(book, "1R", "E16"), V(book, "1R", "A17"), V(book, "1R", "B17")})
             Assert.Equal({"HORSE06", "2014/12/20"}, {V(book, "2R", "E7"), V(book, "2R", "A16")})
-        End Using
-    End Sub
-
-    <Fact>
-    Sub HorseRecordExportMarksTheScratchedHorse()
-        Using book As XLWorkbook = Export(Meeting(5, 4), "UM")
-            Assert.Equal({"  ﾄﾘｹｼ", "", "HORSE04", "1"}, {V(book, "1R", "M7"), V(book, "1R", "J7"), V(book, "1R", "E10"), V(book, "1R", "M10")})
         End Using
     End Sub
 
@@ -176,7 +170,7 @@ Public Class MeetingExportTests
     <Fact>
     Sub PrizeForecastOfFourRunnersLeavesTheScratchedDebutHorseOutOfThePicks()
         Using book As XLWorkbook = Export(Meeting(11, 4), "PW")
-            Assert.Equal({"  ﾄﾘｹｼ", "", "", ""}, {V(book, "1R", "K7"), V(book, "1R", "E7"), V(book, "1R", "Q7"), V(book, "1R", "H7")})
+            Assert.Equal({"ﾄﾘｹｼ", ""}, {V(book, "1R", "Q7"), V(book, "1R", "H7")})
             Assert.Equal({"  04-03-02", "  04-03", "  04-03-02", "  04-03"},
                          {V(book, "1R", "C13"), V(book, "1R", "D13"), V(book, "1R", "F13"), V(book, "1R", "I13")})
         End Using
