@@ -15,7 +15,7 @@ Public Class SettingsTests
             f.RadioButton7.Checked = True
             f.CheckedListBox1.SetItemChecked(3, True)
             f.CheckedListBox1.SelectedIndex = 3
-            f.ListBox1.SelectedIndex = 7
+            f.ListBox1.SelectedIndex = 8 : f.ListBox1.SelectedIndex = 7 ' a change, whatever an earlier test chose
             Confing_Close()
             appSettings = New SetConfing : DenPath = Nothing : xlsPath = Nothing
             Confing_Open()
