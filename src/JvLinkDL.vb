@@ -444,7 +444,8 @@ L1:
         Exit Sub
 
 L2:
-        Resume L1
+        ' A failed write ends the read, with the error in the status bar.
+        frmMain.ToolStripStatusLabel4.Text = "書込エラー:" & Err.Description
 
     End Sub
     ''' <summary>

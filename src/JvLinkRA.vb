@@ -51,7 +51,7 @@ Public Class JvLinkRA
                 ReDim Preserve filesArray(FileCount)
                 ' Strips the extension, so "ABCD1234.jra" gives "ABCD1234", and its first four
                 ' characters pick the folder Den\ABCD\.
-                filesArray(FileCount) = Microsoft.VisualBasic.Left(FileName, InStr(FileName, ".jra", CompareMethod.Binary) - 1)
+                filesArray(FileCount) = Microsoft.VisualBasic.Left(FileName, InStr(FileName, ".jra", CompareMethod.Text) - 1)
                 Continue For
             End If
         Next
@@ -82,7 +82,7 @@ Public Class JvLinkRA
                     Row += 1
                     ReDim Preserve SE(Row)
                     ' Each table is 1-based and its row count lives only in element 1, not element
-                    ' 0. The loops below read it as SE(1).Count.
+                    ' 0. A table with no row has no element 1, so the match loops run to UBound.
                     SE(1).Count = Row
                     SE(Row).Data = 受渡.MidB(Str, 1, 553)
                     SE(Row).KettoNo = 受渡.MidB(Str, 31, 10)
@@ -216,7 +216,7 @@ Public Class JvLinkRA
                     SW_RA = New IO.StreamWriter(OutFile + InFile + "RA.jra", False, System.Text.Encoding.Default)
                     SW_SE = New IO.StreamWriter(OutFile + InFile + "SE.jra", False, System.Text.Encoding.Default)
                     SW_UM = New IO.StreamWriter(OutFile + InFile + "UM.jra", False, System.Text.Encoding.Default)
-                    For i As Integer = 1 To FileSE(1).Count
+                    For i As Integer = 1 To UBound(FileSE)
                         If StopJvFile = True Then Exit For
                         ' SE and UM are scanned in ascending key order, with keys compared as
                         ' strings, so keys must be fixed width for the order to hold. A larger key
@@ -235,7 +235,7 @@ Public Class JvLinkRA
 
                         frmMain.ToolStripStatusLabel3.Text = ("SE  " & FileSE(i).Bamei & " " & i & " / " & FileSE(1).Count)
 
-                        For k As Integer = SeCntStartFlag To SE(1).Count
+                        For k As Integer = SeCntStartFlag To UBound(SE)
 
                             ' The first larger key ends the scan and is remembered as the next
                             ' starting row.
@@ -258,7 +258,7 @@ Public Class JvLinkRA
                                 End If
                                 BackDate = SE(k).DateNo
 
-                                For RaRow As Integer = SwNA To RA(1).Count
+                                For RaRow As Integer = SwNA To UBound(RA)
                                     受渡.DoEvents()
                                     If StopJvFile = True Then Exit For
 

@@ -145,7 +145,7 @@ Public Class JvLinkTK
 
                         BackKetto = Jv.UmaKetto(I)
                         受渡.DoEvents()
-                        For j As Integer = SECntStartFlag To SE(1).Count
+                        For j As Integer = SECntStartFlag To UBound(SE)
                             If BackKetto < SE(j).KettoNo Then
                                 CntEndFlag = j
                                 Exit For
@@ -167,7 +167,7 @@ Public Class JvLinkTK
 
                                 ' Every RA row with the matching date key is written, and the
                                 ' first later date is kept in SwNB as the resume row.
-                                For k As Integer = SwNA To RA(1).Count
+                                For k As Integer = SwNA To UBound(RA)
                                     受渡.DoEvents()
                                     If StopJvFile = True Then Exit For
                                     If BackDate < RA(k).DateNo Then

@@ -163,7 +163,7 @@ Public Class frmMain
 
         ToolStripStatusLabel3.Text = ""
         ToolStripStatusLabel4.Text = ""
-        If Directory.Exists(DenPath) <> False Then
+        If Directory.Exists(DenPath & "RCOV\") <> False Then
             Dim mDir As String = DenPath & "RCOV\"
 
             Dim mFIL As String = "*.jra"

@@ -85,6 +85,31 @@ Public Class ConversionListTests
     End Sub
 
     <Fact>
+    Sub BothConversionsWithAnEmptyDumpOrCardWriteWhatMatches()
+        Dim f As frmMain = MainForm()
+        Dim data As String = NewFolders() & "/data/"
+        Dumps(data & "RCOV/")
+        WriteLines(data & "RCOV/RA.txt")
+        Dumps(data & "TCOV/")
+        WriteLines(data & "TCOV/SE.txt")
+        WriteLines(data & "RCOV/20150105.jra", "20150105")
+        WriteLines(data & "RCOV/20150111.jra", "20150111")
+        Dim den As String = data & "Den/2015/201501"
+        WriteLines(den & "05SE.txt", SE("2015010505", H1))
+        WriteLines(den & "11SE.txt")
+        WriteLines(data & "TCOV/TK.txt", TK("2015020105", "TOKU1", H1))
+
+        Raise(f, "今週データ変換ToolStripMenuItem_Click")
+        Raise(f, "特別データ変換ToolStripMenuItem_Click")
+
+        Assert.Equal({SE(D1, H1), SE(D2, H1)}, File.ReadAllLines(den & "05SE.jra"))
+        Assert.Empty(File.ReadAllLines(den & "05RA.jra"))
+        Assert.Empty(File.ReadAllLines(den & "11SE.jra"))
+        Assert.Empty(File.ReadAllLines(data & "TCOV/SE.jra"))
+        Assert.Equal({UM(H1)}, File.ReadAllLines(data & "TCOV/UM.jra"))
+    End Sub
+
+    <Fact>
     Sub BothConversionsWithoutUmTxtWriteTheCardsWithNoHorseRecords()
         Dim f As frmMain = MainForm()
         Dim data As String = NewFolders() & "/data/"

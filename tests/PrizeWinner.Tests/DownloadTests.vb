@@ -59,6 +59,25 @@ Public Class DownloadTests
     End Sub
 
     <Fact>
+    Sub WeeklyDownloadWithoutRcovDoesNothingWhenTheUserWillNotCreateIt()
+        Dim f As frmMain = MainForm()
+        JVLink.Paid = True
+        WriteLines(Path.Combine(jv, "RACE", "a.jvd"), Rec("RA", 30))
+        Directory.Delete(Path.Combine(root, "data", "RCOV"))
+        ' Answers No to the question whether to create RCOV.
+        Using answer As New Timer With {.Interval = 200, .Enabled = True}
+            AddHandler answer.Tick, Sub()
+                                        For Each w As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                                            If w.GetType().Name = "MessageBoxForm" Then w.DialogResult = DialogResult.No
+                                        Next
+                                    End Sub
+            Raise(f, "Button5_Click")
+        End Using
+        Assert.False(Directory.Exists(Path.Combine(root, "data", "RCOV")))
+        Assert.False(Directory.Exists(Path.Combine(root, "data", "Den", "2015")))
+    End Sub
+
+    <Fact>
     Sub ResultsDownloadWritesEachMeetingOfEachFile()
         Dim f As frmMain = MainForm()
         JVLink.Paid = True
@@ -87,6 +106,20 @@ Public Class DownloadTests
         Has("TCOV/RA.txt", Rec("RA", 30))
         Has("TCOV/SE.txt", Rec("SE", 40))
         Has("TCOV/Kisi.txt", Rec("KS", 30))
+    End Sub
+
+    <Fact>
+    Sub SpecialDownloadThatCannotWriteTkTxtEndsWithTheError()
+        JVLink.Paid = True
+        WriteLines(Path.Combine(jv, "TOKU", "a.jvd"), Rec("TK", 30))
+        Directory.CreateDirectory(Path.Combine(root, "data", "TCOV", "TK.txt"))
+        ' Off the test's thread, so that a download that never ends fails the test.
+        Dim run As Threading.Tasks.Task(Of String) = Threading.Tasks.Task.Run(Function()
+                                                  Call New JvLinkDL().JvOpen("20150101000000", "TOKU", 2)
+                                                  Return PrizeWinner.My.MyProject.Forms.frmMain.ToolStripStatusLabel4.Text
+                                              End Function)
+        Assert.True(run.Wait(10000))
+        Assert.StartsWith("書込エラー:", run.Result)
     End Sub
 
     <Fact>
