@@ -90,8 +90,7 @@ Public Class vUmaFuk
 
     End Sub
     ''' <summary>
-    ''' Unlike KS_Open, this sets only DenText; OdzText and t keep their earlier values. With a
-    ''' single-line file DenText is not changed at all.
+    ''' Loads the last record of the file, as KS_Open does.
     ''' </summary>
     Public Sub Jv_Open_AUTO(ByVal strYomi As String)
 
@@ -120,12 +119,16 @@ Public Class vUmaFuk
 
             n = Denp.GetUpperBound(0)
 
+            DenText = Denp(n)
             If n > 0 Then
 
-                DenText = Denp(n)
                 If Denp(n).Trim = "" Then DenText = Denp(n - 1)
 
             End If
+
+            OdzText = Mid(DenText, 41, 1989)
+
+            t = Tosu()
 
             'オッズファイルの有無
             OdzFile = True
@@ -134,8 +137,8 @@ Public Class vUmaFuk
 
     End Sub
     ''' <summary>
-    ''' Manual is compared as a string with GetOddsDate, year plus MMDDhhmm. This works only because
-    ''' both are fixed-width digits.
+    ''' Loads the last record announced at or before Manual. Manual is compared as a string with
+    ''' GetOddsDate, year plus MMDDhhmm. This works only because both are fixed-width digits.
     ''' </summary>
     Public Sub Jv_Open_Time(ByVal strYomi As String, ByVal Manual As String)
 
@@ -162,11 +165,16 @@ Public Class vUmaFuk
 
             r = New System.IO.StreamReader(Denbun, System.Text.Encoding.Default)
 
+            Dim Den As String
             Do Until r.EndOfStream
 
-                If GetOddsDate() > Manual Then
+                ' A blank line, or a record announced after Manual, is passed over: the record kept
+                ' before it stays.
+                Den = DenText
+                DenText = r.ReadLine
+                If DenText.Trim = "" Or GetOddsDate() > Manual Then
 
-                    DenText = r.ReadLine
+                    DenText = Den
 
                 End If
 
@@ -460,13 +468,13 @@ skip:
     Public Function OddsLast() As Boolean
 
         Select Case DataKubun()
-            Case "1"
+            Case "1" : chkData = False
             Case "2" : chkData = True
-            Case "3" : Exit Select
+            Case "3" : chkData = False
             Case "4" : chkData = True
             Case "5" : chkData = True
             Case "9" : chkData = True
-            Case "0" : Exit Select
+            Case "0" : chkData = False
             Case Else : chkData = False
         End Select
         Return chkData

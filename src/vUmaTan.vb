@@ -85,7 +85,8 @@ Public Class vUmaTan
                     DenText = strSplit(j - 1)
                 End If
             End If
-            ' Only DenText is set here. OdzText and t keep whatever values they had before.
+            OdzText = Mid(DenText, 41, 3978)
+            t = Tosu()
             OdzFile = True
         End If
     End Sub
@@ -106,11 +107,15 @@ Public Class vUmaTan
         If System.IO.File.Exists(Odzfpath) Then
             Dim odz As New IO.StreamReader(Odzfpath, System.Text.Encoding.Default)
 
+            Dim Den As String
             While Not odz.EndOfStream
                 ' The cutoff is a plain string comparison on the 12 characters of year plus
-                ' MMDDhhmm.
-                If GetOddsDate() > Manual Then
-                    DenText = odz.ReadLine
+                ' MMDDhhmm. A blank line, or a record announced after the cutoff, is passed over:
+                ' the record kept before it stays.
+                Den = DenText
+                DenText = odz.ReadLine
+                If DenText.Trim = "" Or GetOddsDate() > Manual Then
+                    DenText = Den
                 End If
             End While
 
@@ -303,13 +308,13 @@ Public Class vUmaTan
         Return Mid(DenText, 3, 1)
     End Function
     Public Function OddsLast() As Boolean
-        ' Codes 1, 3 and 0 do not assign chkData, so for them the result is whatever an earlier
-        ' call left.
         Select Case DataKubun()
             Case "1"        'ﾄｰﾀﾙﾃﾞｰﾀ
+                chkData = False
             Case "2"        '前日売最終
                 chkData = True
             Case "3"        '最終
+                chkData = False
             Case "4"        '確定
                 chkData = True
             Case "5"        '月曜確定
@@ -317,6 +322,7 @@ Public Class vUmaTan
             Case "9"        'ﾚｰｽ中止
                 chkData = True
             Case "0"        'ﾚｺｰﾄﾞ削除
+                chkData = False
             Case Else
                 chkData = False
         End Select

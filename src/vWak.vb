@@ -56,6 +56,10 @@ Public Class vWak
                 ' before it is the latest record.
                 If DenLine(line).Trim = "" Then DenText = DenLine(line - 1)
             End If
+            TanText = Mid(DenText, 44, 224)
+            FukText = Mid(DenText, 268, 336)
+            WakText = Mid(DenText, 604, 324)
+            t = CInt(Tosu)
             OdzFile = True
         End If
     End Sub
@@ -120,7 +124,8 @@ Public Class vWak
     Public Sub Jv_READ(ByVal Index As Integer)
         If OdzFile = False Then Exit Sub
         DenText = strOdds(Index)
-        ' Same cut as in Jv_Open_Time and Excel_ListView, so keep the offsets in step.
+        ' Same cut as in Jv_Open_AUTO, Jv_Open_Time and Excel_ListView, so keep the offsets in
+        ' step.
         TanText = Mid(DenText, 44, 224)
         FukText = Mid(DenText, 268, 336)
         WakText = Mid(DenText, 604, 324)
@@ -390,9 +395,11 @@ Public Class vWak
     Public Function OddsLast() As Boolean
         Select Case DataKubun()
             Case "1"
+                chkData = False
             Case "2"
                 chkData = True
             Case "3"
+                chkData = False
             Case "4"
                 chkData = True
             Case "5"
@@ -400,6 +407,7 @@ Public Class vWak
             Case "9"
                 chkData = True
             Case "0"
+                chkData = False
             Case Else
                 chkData = False
         End Select

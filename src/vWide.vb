@@ -83,8 +83,8 @@ Public Class vWide
                     DenText = strAry(UpperNo - 1)
                 End If
             End If
-            ' Unlike KS_Open, this leaves OdzText and t unchanged. The pair getters keep reading
-            ' the earlier record until Jv_READ or KS_Open sets them.
+            OdzText = Mid(DenText, 41, 2601)
+            t = Tosu()
             OdzFile = True
         End If
     End Sub
@@ -104,9 +104,14 @@ Public Class vWide
         OdzFile = False
         If System.IO.File.Exists(FilePath) Then
             sr = New StreamReader(FilePath, System.Text.Encoding.Default)
+            Dim s As String
             Do While sr.EndOfStream <> True
-                If GetOddsDate() > Manual Then
-                    DenText = sr.ReadLine()
+                ' A blank line, or a record announced after Manual, is passed over: the record
+                ' kept before it stays.
+                s = DenText
+                DenText = sr.ReadLine()
+                If DenText.Trim = "" Or GetOddsDate() > Manual Then
+                    DenText = s
                 End If
             Loop
             OdzText = Mid(DenText, 41, 2601)
@@ -332,9 +337,11 @@ Public Class vWide
     Public Function OddsLast() As Boolean
         Select Case DataKubun()
             Case "1"
+                chkData = False
             Case "2"
                 chkData = True
             Case "3"
+                chkData = False
             Case "4"
                 chkData = True
             Case "5"
@@ -342,6 +349,7 @@ Public Class vWide
             Case "9"
                 chkData = True
             Case "0"
+                chkData = False
             Case Else
                 chkData = False
         End Select

@@ -89,4 +89,41 @@ Public Class OddsTests
             Assert.Empty(book.Worksheet("３連単").CellsUsed())
         End Using
     End Sub
+
+    ''' <summary>
+    ''' A record of the odds file spec (O1 to O4) for 中山 on 2016-12-25 with 3 runners: data kind,
+    ''' race, announce time hhmm and the odds in tenths of pair 1-2, whose field starts at col.
+    ''' </summary>
+    Private Shared Function OddsRec(spec As String, col As Integer, width As Integer, kind As String, race As String, time As String, odds As Integer) As String
+        Return Rec(700, 1, spec & kind & "2016122620161225060508" & race & "1225" & time & "03037", col, Right("00000" & odds, width))
+    End Function
+
+    ''' <summary>
+    ''' The timed open of each reader, called directly (確定オッズ reads whole files): with a time
+    ''' the last record announced up to it, without one the file's last record; OddsLast of each.
+    ''' </summary>
+    <Theory>
+    <InlineData(GetType(vWak), "O1", 615, 5)>
+    <InlineData(GetType(vUmaFuk), "O2", 45, 6)>
+    <InlineData(GetType(vWide), "O3", 45, 5)>
+    <InlineData(GetType(vUmaTan), "O4", 45, 6)>
+    Sub TimedOpenTakesTheRecordOfTheTime(reader As Type, spec As String, col As Integer, width As Integer)
+        Dim den As String = Path.Combine(NewFolders(), "data")
+        ' Lines end in CR LF, as these files come from Windows.
+        File.WriteAllText(Path.Combine(den, "A.txt"), OddsRec(spec, col, width, "1", "11", "1200", 123) & vbCrLf & OddsRec(spec, col, width, "4", "11", "1500", 456) & vbCrLf, Text.Encoding.Default)
+        File.WriteAllText(Path.Combine(den, "B.txt"), OddsRec(spec, col, width, "1", "12", "1600", 78) & vbCrLf, Text.Encoding.Default)
+        Dim r As Object = Activator.CreateInstance(reader)
+        Dim open = Sub(name As String, time As String)
+                       Assert.True(Threading.Tasks.Task.Run(Sub() r.Jv_Open_Time(name, time)).Wait(10000), "Jv_Open_Time hangs")
+                   End Sub
+        open("A", "201612251600")
+        Assert.Equal("45.6 True", Trim(r.Odds(1, 2)) & " " & r.OddsLast())
+        open("B", "")
+        Assert.Equal("7.8 False", Trim(r.Odds(1, 2)) & " " & r.OddsLast())
+        ' vWak's timed open reads the file's last record whatever the time.
+        If reader IsNot GetType(vWak) Then
+            open("A", "201612251300")
+            Assert.Equal("12.3 False", Trim(r.Odds(1, 2)) & " " & r.OddsLast())
+        End If
+    End Sub
 End Class
