@@ -408,7 +408,7 @@ skip:
 
         Dim strDATE As String
         strDATE = Year() & "/" & Month() & "/" & Day()
-        Week = "(" & WeekdayName(Weekday(strDATE, FirstDayOfWeek.Sunday), True, FirstDayOfWeek.System) & ")"
+        Week = "(" & WeekdayName(Weekday(strDATE, FirstDayOfWeek.Sunday), True, FirstDayOfWeek.Sunday) & ")"
 
     End Function
     Public Function JvDate() As String

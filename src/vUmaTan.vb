@@ -269,7 +269,7 @@ Public Class vUmaTan
     End Function
     Public Function Week() As String
         Dim strBuf1 As String = Year() & "/" & Month() & "/" & Day()
-        strBuf1 = "(" & WeekdayName(Weekday(strBuf1), True) & ")"
+        strBuf1 = "(" & WeekdayName(Weekday(strBuf1), True, FirstDayOfWeek.Sunday) & ")"
         Return strBuf1
     End Function
     Public Function JvDate() As String

@@ -295,7 +295,7 @@ Public Class vWide
     Public Function Week() As String
         Dim a As String
         a = Year() + "/" + Month() + "/" + Day()
-        a = "(" + WeekdayName(Weekday(CDate(a)), True) + ")"
+        a = "(" + WeekdayName(Weekday(CDate(a)), True, FirstDayOfWeek.Sunday) + ")"
         Return a
     End Function
     Public Function JvDate() As String
