@@ -150,37 +150,37 @@ Public Class vWak
             Dim Total As Integer
             Dim MyLine As Integer
             Dim Index As Integer
-            Using sr As New StreamReader(Yomi, Encoding.Default)
-                MyLine = 0
-                Index = 1
-                Total = 0
-                With frmMain.ListView2
-                    .Items.Clear()
-                    Do While sr.EndOfStream = False
-                        DenText = sr.ReadLine()
-                        If DenText.Trim <> "" Then
-                            TanText = Mid(DenText, 44, 224)
-                            FukText = Mid(DenText, 268, 336)
-                            WakText = Mid(DenText, 604, 324)
-                            t = CInt(Tosu)
-                            Total += t
-                            .Items.Add(Baba)
-                            ' MyLine counts only added rows, so it stays the item index even when
-                            ' blank lines are skipped.
-                            .Items(MyLine).SubItems.Add(RaceNo)
-                            .Items(MyLine).SubItems.Add("")
-                            .Items(MyLine).SubItems.Add(Kaiji() & "回" & Nichi() & "日")
-                            .Items(MyLine).SubItems.Add(Tosu)
-                            .Items(MyLine).SubItems.Add("")
-                            .Items(MyLine).SubItems.Add(OddsTime)
-                            .Items(MyLine).SubItems.Add(Date8)
-                            .Items(MyLine).Checked = True
-                            MyLine += 1
-                            Index += t
-                        End If
-                    Loop
-                End With
-            End Using
+            Dim sr As New StreamReader(Yomi, Encoding.Default)
+            MyLine = 0
+            Index = 1
+            Total = 0
+            With frmMain.ListView2
+                .Items.Clear()
+                Do While sr.EndOfStream = False
+                    DenText = sr.ReadLine()
+                    If DenText.Trim <> "" Then
+                        TanText = Mid(DenText, 44, 224)
+                        FukText = Mid(DenText, 268, 336)
+                        WakText = Mid(DenText, 604, 324)
+                        t = CInt(Tosu)
+                        Total += t
+                        .Items.Add(Baba)
+                        ' MyLine counts only added rows, so it stays the item index even when
+                        ' blank lines are skipped.
+                        .Items(MyLine).SubItems.Add(RaceNo)
+                        .Items(MyLine).SubItems.Add("")
+                        .Items(MyLine).SubItems.Add(Kaiji() & "回" & Nichi() & "日")
+                        .Items(MyLine).SubItems.Add(Tosu)
+                        .Items(MyLine).SubItems.Add("")
+                        .Items(MyLine).SubItems.Add(OddsTime)
+                        .Items(MyLine).SubItems.Add(Date8)
+                        .Items(MyLine).Checked = True
+                        MyLine += 1
+                        Index += t
+                    End If
+                Loop
+            End With
+            sr.Close()
         End If
     End Sub
 
