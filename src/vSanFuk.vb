@@ -103,17 +103,26 @@ Public Class vSanFuk
             Dim strBuff() As String = Split(strText, vbNewLine)
             Dim SithisepoNum As Integer = strBuff.GetUpperBound(0)
             Me.DenText = strBuff(SithisepoNum)
+            If SithisepoNum > 0 Then
+                If strBuff(SithisepoNum).Trim = "" Then
+                    Me.DenText = strBuff(SithisepoNum - 1)
+                End If
+            End If
+
+            OdzText = Mid(DenText, 41, 12240)
+
+            t = Tosu()
 
             OdzFile = True
 
             ReDim UmaFuk3(18)
 
-            ' Offsets are filled only for first horses up to t. This method never calls Tosu, so t
-            ' is whatever the previously read record set.
+            ' Offsets are filled only for first horses up to t, the record's horse count.
             For i = 1 To t
 
                 If i = 1 Then
                     UmaFuk3(1) = 0
+                    UmaSum = 0
                 Else
                     k = i - 1
                     ' UmaFuk3(i) counts the trios whose first horse is below i, since first horse
@@ -132,7 +141,7 @@ Public Class vSanFuk
     Public Sub Jv_Open_Time(ByVal strYomi As String, ByVal Manual As String)
 
         If Manual = "" Then
-            Jv_Open_AUTO(Me.DenText)
+            Jv_Open_AUTO(strYomi)
             Exit Sub
         End If
 
@@ -150,11 +159,11 @@ Public Class vSanFuk
 
             Do While sr.EndOfStream = False
 
+                Me.DenText = sr.ReadLine
                 ' GetOddsDate is the year plus MMDDhhmm, a fixed twelve digits, so comparing
-                ' strings follows time order.
-                If GetOddsDate() > Manual Then
-                    Me.DenText = sr.ReadLine
-                End If
+                ' strings follows time order. The first record announced after Manual is kept, else
+                ' the last one.
+                If GetOddsDate() > Manual Then Exit Do
 
             Loop
 
@@ -172,6 +181,7 @@ Public Class vSanFuk
 
                 If i = 1 Then
                     UmaFuk3(1) = 0
+                    UmaSum = 0
                 Else
                     k = i - 1
                     UmaSum = UmaSum + (18 - k) * (17 - k) / 2
@@ -213,6 +223,7 @@ Public Class vSanFuk
 
                 If i = 1 Then
                     UmaFuk3(1) = 0
+                    UmaSum = 0
                 Else
                     k = i - 1
                     UmaSum = UmaSum + (18 - k) * (17 - k) / 2
@@ -449,9 +460,11 @@ Public Class vSanFuk
 
         Select Case DataKubun()
             Case "1"
+                chkData = False
             Case "2"
                 chkData = True
             Case "3"
+                chkData = False
             Case "4"
                 chkData = True
             Case "5"
@@ -459,6 +472,7 @@ Public Class vSanFuk
             Case "9"
                 chkData = True
             Case "0"
+                chkData = False
             Case Else
                 chkData = False
         End Select

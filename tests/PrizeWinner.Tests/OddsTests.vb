@@ -89,4 +89,37 @@ Public Class OddsTests
             Assert.Empty(book.Worksheet("３連単").CellsUsed())
         End Using
     End Sub
+
+    ''' <summary>
+    ''' Writes Den\name.txt with two records of race 11 at 中山 (4 runners, odds put at column at), a
+    ''' mid-day one at 14:50 and the final one at 15:30, each ending in CR LF; returns its path.
+    ''' </summary>
+    Private Shared Function TwoRecords(name As String, size As Integer, at As Integer, odds As String) As String
+        Dim file As String = Path.Combine(NewFolders(), "data", name & ".txt")
+        Dim head As String = "201612262016122506050811"
+        IO.File.WriteAllText(file, Rec(size, 1, name & "1" & head & "1225145004047", at, odds) & vbCrLf &
+                                   Rec(size, 1, name & "4" & head & "1225153004047", at, odds) & vbCrLf, Text.Encoding.Default)
+        Return file
+    End Function
+
+    ''' <summary>vSanFuk called directly: 確定オッズ opens a new one once and never by time.</summary>
+    <Fact>
+    Sub TrioReaderOpensLatestOrByTimeAndReopens()
+        ' Trio 2-3-4 is slot 137 of 816, at column 40 + 136 * 15 + 1.
+        Dim file As String = TwoRecords("O5", 12291, 2081, "020304000123002")
+        Dim r As New vSanFuk
+        ' No time: the latest record of the file, with its odds.
+        r.Jv_Open_Time("O5", "")
+        Assert.Equal(12.3, Val(r.Odds(4, 3, 2)))
+        Assert.True(r.OddsLast())
+        ' A time: the first record announced after it.
+        Assert.True(Threading.Tasks.Task.Run(Sub() r.Jv_Open_Time("O5", "201612251500")).Wait(10000))
+        Assert.Equal("15:30", r.OddsTime())
+        ' Each open lays the slots out anew; the race's first record is a mid-day one.
+        r.Jv_Open(file)
+        r.Jv_Open(file)
+        r.Jv_READ("201612250611")
+        Assert.Equal(12.3, Val(r.Odds(2, 3, 4)))
+        Assert.False(r.OddsLast())
+    End Sub
 End Class
