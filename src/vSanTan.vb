@@ -96,11 +96,12 @@ Public Class vSanTan
             sr.Close()
             ss = Split(DataText, vbCrLf)
             Count = ss.GetUpperBound(0)
-            ' With a single line, Count is 0 and DenText is not reassigned here.
+            DenText = ss(Count)
             If Count > 0 Then
-                DenText = ss(Count)
                 If ss(Count).Trim = "" Then DenText = ss(Count - 1)
             End If
+            OdzText = Mid(DenText, 41, 83232)         'オッズだけ抜き取る
+            t = Tosu()
             OdzFile = True
         End If
     End Sub
@@ -123,11 +124,11 @@ Public Class vSanTan
         If System.IO.File.Exists(FName) Then
             sr = New System.IO.StreamReader(FName, System.Text.Encoding.Default)
             Do Until sr.EndOfStream = True
+                DenText = sr.ReadLine
                 ' GetOddsDate is the year plus MMddHHmm, 12 characters, compared as a string.
-                ' Manual must use the same fixed-width form for the ordering to hold.
-                If GetOddsDate() > Manual Then
-                    DenText = sr.ReadLine
-                End If
+                ' Manual must use the same fixed-width form for the ordering to hold. The first
+                ' record announced after Manual is kept, else the last one.
+                If GetOddsDate() > Manual Then Exit Do
             Loop
             OdzText = Mid(DenText, 41, 83232)         'オッズだけ抜き取る
             t = Tosu()
@@ -350,16 +351,14 @@ Public Class vSanTan
     End Function
 
     Public Function OddsLast() As Boolean
-        ' chkData is a field, and cases "1", "3" and "0" leave it unchanged. For those cases the
-        ' result is whatever the previous call left.
         Select Case DataKubun
-            Case "1"                        'ダミー
+            Case "1" : chkData = False      'ダミー
             Case "2" : chkData = True       '前日売最終
-            Case "3"                        '最終
+            Case "3" : chkData = False      '最終
             Case "4" : chkData = True       '確定
             Case "5" : chkData = True       '確定(月曜日)
             Case "9" : chkData = True       'レース中止
-            Case "0"                        '取得なし
+            Case "0" : chkData = False      '取得なし
             Case Else : chkData = False
         End Select
         Return chkData

@@ -122,4 +122,23 @@ Public Class OddsTests
         Assert.Equal(12.3, Val(r.Odds(2, 3, 4)))
         Assert.False(r.OddsLast())
     End Sub
+
+    ''' <summary>vSanTan called directly: 確定オッズ never opens it by time or latest.</summary>
+    <Fact>
+    Sub TrifectaReaderOpensLatestOrByTime()
+        Dim file As String = TwoRecords("O6", 83283, 41, "01020300004560001")
+        IO.File.WriteAllText(file.Replace("O6", "O6a"), IO.File.ReadAllText(file, Text.Encoding.Default).Substring(83285), Text.Encoding.Default)
+        Dim r As New vSanTan
+        ' No time, on a file of one record: that record, with its odds.
+        r.Jv_Open_Time("O6a", "")
+        Assert.Equal(45.6, Val(r.Odds(1, 2, 3)))
+        Assert.True(r.OddsLast())
+        ' A time: the first record announced after it.
+        Assert.True(Threading.Tasks.Task.Run(Sub() r.Jv_Open_Time("O6", "201612251500")).Wait(10000))
+        Assert.Equal("15:30", r.OddsTime())
+        ' The race's first record is a mid-day one.
+        r.Jv_Open(file)
+        r.Jv_READ("201612250611")
+        Assert.False(r.OddsLast())
+    End Sub
 End Class
