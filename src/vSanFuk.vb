@@ -77,6 +77,20 @@ Public Class vSanFuk
 
             OdzFile = True
 
+            ReDim UmaFuk3(18)
+
+            For i = 1 To t
+
+                If i = 1 Then
+                    UmaFuk3(1) = 0
+                    UmaSum = 0
+                Else
+                    k = i - 1
+                    UmaSum = UmaSum + (18 - k) * (17 - k) / 2
+                    UmaFuk3(i) = UmaSum
+                End If
+            Next i
+
         End If
 
 

@@ -102,7 +102,7 @@ Public Class OddsTests
         Return file
     End Function
 
-    ''' <summary>vSanFuk called directly: 確定オッズ opens a new one once and never by time.</summary>
+    ''' <summary>vSanFuk called directly: 確定オッズ opens a new one once and never by time or schedule.</summary>
     <Fact>
     Sub TrioReaderOpensLatestOrByTimeAndReopens()
         ' Trio 2-3-4 is slot 137 of 816, at column 40 + 136 * 15 + 1.
@@ -121,6 +121,10 @@ Public Class OddsTests
         r.Jv_READ("201612250611")
         Assert.Equal(12.3, Val(r.Odds(2, 3, 4)))
         Assert.False(r.OddsLast())
+        ' The schedule's open lays them out too.
+        r = New vSanFuk
+        r.KS_Open("O5")
+        Assert.Equal(12.3, Val(r.Odds(2, 3, 4)))
     End Sub
 
     ''' <summary>vSanTan called directly: 確定オッズ never opens it by time or latest.</summary>
