@@ -137,8 +137,9 @@ Public Class vUmaFuk
 
     End Sub
     ''' <summary>
-    ''' Loads the last record announced at or before Manual. Manual is compared as a string with
-    ''' GetOddsDate, year plus MMDDhhmm. This works only because both are fixed-width digits.
+    ''' Loads the first record announced after Manual, else the last. Manual is compared as a
+    ''' string with GetOddsDate, year plus MMDDhhmm. This works only because both are fixed-width
+    ''' digits.
     ''' </summary>
     Public Sub Jv_Open_Time(ByVal strYomi As String, ByVal Manual As String)
 
@@ -165,18 +166,11 @@ Public Class vUmaFuk
 
             r = New System.IO.StreamReader(Denbun, System.Text.Encoding.Default)
 
-            Dim Den As String
             Do Until r.EndOfStream
 
-                ' A blank line, or a record announced after Manual, is passed over: the record kept
-                ' before it stays.
-                Den = DenText
                 DenText = r.ReadLine
-                If DenText.Trim = "" Or GetOddsDate() > Manual Then
-
-                    DenText = Den
-
-                End If
+                ' The first record announced after Manual is kept, else the last one.
+                If GetOddsDate() > Manual Then Exit Do
 
             Loop
 

@@ -107,16 +107,11 @@ Public Class vUmaTan
         If System.IO.File.Exists(Odzfpath) Then
             Dim odz As New IO.StreamReader(Odzfpath, System.Text.Encoding.Default)
 
-            Dim Den As String
             While Not odz.EndOfStream
-                ' The cutoff is a plain string comparison on the 12 characters of year plus
-                ' MMDDhhmm. A blank line, or a record announced after the cutoff, is passed over:
-                ' the record kept before it stays.
-                Den = DenText
                 DenText = odz.ReadLine
-                If DenText.Trim = "" Or GetOddsDate() > Manual Then
-                    DenText = Den
-                End If
+                ' The cutoff is a plain string comparison on the 12 characters of year plus
+                ' MMDDhhmm. The first record announced after it is kept, else the last one.
+                If GetOddsDate() > Manual Then Exit While
             End While
 
             OdzText = Mid(DenText, 41, 3978)

@@ -104,15 +104,10 @@ Public Class vWide
         OdzFile = False
         If System.IO.File.Exists(FilePath) Then
             sr = New StreamReader(FilePath, System.Text.Encoding.Default)
-            Dim s As String
             Do While sr.EndOfStream <> True
-                ' A blank line, or a record announced after Manual, is passed over: the record
-                ' kept before it stays.
-                s = DenText
                 DenText = sr.ReadLine()
-                If DenText.Trim = "" Or GetOddsDate() > Manual Then
-                    DenText = s
-                End If
+                ' The first record announced after Manual is kept, else the last one.
+                If GetOddsDate() > Manual Then Exit Do
             Loop
             OdzText = Mid(DenText, 41, 2601)
             t = Tosu()

@@ -100,7 +100,8 @@ Public Class OddsTests
 
     ''' <summary>
     ''' The timed open of each reader, called directly (確定オッズ reads whole files): with a time
-    ''' the last record announced up to it, without one the file's last record; OddsLast of each.
+    ''' the first record announced after it, else the last; without one the file's last record;
+    ''' OddsLast of each.
     ''' </summary>
     <Theory>
     <InlineData(GetType(vWak), "O1", 615, 5)>
@@ -122,8 +123,64 @@ Public Class OddsTests
         Assert.Equal("7.8 False", Trim(r.Odds(1, 2)) & " " & r.OddsLast())
         ' vWak's timed open reads the file's last record whatever the time.
         If reader IsNot GetType(vWak) Then
-            open("A", "201612251300")
+            open("A", "201612251100")
             Assert.Equal("12.3 False", Trim(r.Odds(1, 2)) & " " & r.OddsLast())
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Writes Den\name.txt with two records of race 11 at 中山 (4 runners, odds put at column at), a
+    ''' mid-day one at 14:50 and the final one at 15:30, each ending in CR LF; returns its path.
+    ''' </summary>
+    Private Shared Function TwoRecords(name As String, size As Integer, at As Integer, odds As String) As String
+        Dim file As String = Path.Combine(NewFolders(), "data", name & ".txt")
+        Dim head As String = "201612262016122506050811"
+        IO.File.WriteAllText(file, Rec(size, 1, name & "1" & head & "1225145004047", at, odds) & vbCrLf &
+                                   Rec(size, 1, name & "4" & head & "1225153004047", at, odds) & vbCrLf, Text.Encoding.Default)
+        Return file
+    End Function
+
+    ''' <summary>vSanFuk called directly: 確定オッズ opens a new one once and never by time or schedule.</summary>
+    <Fact>
+    Sub TrioReaderOpensLatestOrByTimeAndReopens()
+        ' Trio 2-3-4 is slot 137 of 816, at column 40 + 136 * 15 + 1.
+        Dim file As String = TwoRecords("O5", 12291, 2081, "020304000123002")
+        Dim r As New vSanFuk
+        ' No time: the latest record of the file, with its odds.
+        r.Jv_Open_Time("O5", "")
+        Assert.Equal(12.3, Val(r.Odds(4, 3, 2)))
+        Assert.True(r.OddsLast())
+        ' A time: the first record announced after it.
+        Assert.True(Threading.Tasks.Task.Run(Sub() r.Jv_Open_Time("O5", "201612251500")).Wait(10000))
+        Assert.Equal("15:30", r.OddsTime())
+        ' Each open lays the slots out anew; the race's first record is a mid-day one.
+        r.Jv_Open(file)
+        r.Jv_Open(file)
+        r.Jv_READ("201612250611")
+        Assert.Equal(12.3, Val(r.Odds(2, 3, 4)))
+        Assert.False(r.OddsLast())
+        ' The schedule's open lays them out too.
+        r = New vSanFuk
+        r.KS_Open("O5")
+        Assert.Equal(12.3, Val(r.Odds(2, 3, 4)))
+    End Sub
+
+    ''' <summary>vSanTan called directly: 確定オッズ never opens it by time or latest.</summary>
+    <Fact>
+    Sub TrifectaReaderOpensLatestOrByTime()
+        Dim file As String = TwoRecords("O6", 83283, 41, "01020300004560001")
+        IO.File.WriteAllText(file.Replace("O6", "O6a"), IO.File.ReadAllText(file, Text.Encoding.Default).Substring(83285), Text.Encoding.Default)
+        Dim r As New vSanTan
+        ' No time, on a file of one record: that record, with its odds.
+        r.Jv_Open_Time("O6a", "")
+        Assert.Equal(45.6, Val(r.Odds(1, 2, 3)))
+        Assert.True(r.OddsLast())
+        ' A time: the first record announced after it.
+        Assert.True(Threading.Tasks.Task.Run(Sub() r.Jv_Open_Time("O6", "201612251500")).Wait(10000))
+        Assert.Equal("15:30", r.OddsTime())
+        ' The race's first record is a mid-day one.
+        r.Jv_Open(file)
+        r.Jv_READ("201612250611")
+        Assert.False(r.OddsLast())
     End Sub
 End Class
