@@ -402,13 +402,15 @@ Module シート予想
                 Next n
                 ' ワイド・馬連
                 HeadDen = 8 + Tousu : HeadWide = HeadDen
-                ' Pairs with n below k give 6 rows in column I. Triples in rising order give the
-                ' 10 sets of three among picks 1 to 5 in column F.
+                ' Pairs with n below k give 6 rows in column I, and the same pairs under ワイド in
+                ' column J. Triples in rising order give the 10 sets of three among picks 1 to 5 in
+                ' column F.
                 For n = 1 To Math.Min(3, Tousu)                                            ' 今回は９ワイド
                     For k = 1 To Math.Min(4, Tousu)
                         If n < k Then
                             HeadWide += 1
                             .Range("I" & HeadWide).Value = "  " & Win5Info(n, 3) & "-" & Win5Info(k, 3)
+                            .Range("J" & HeadWide).Value = "  " & Win5Info(n, 3) & "-" & Win5Info(k, 3)
                         End If
                         For l = 1 To Math.Min(5, Tousu)
                             If n < k And n < l And k < l Then                   ' 着順指定

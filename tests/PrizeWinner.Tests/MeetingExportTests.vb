@@ -160,9 +160,9 @@ Public Class MeetingExportTests
             Assert.Equal({"HORSE01", "05", "1,000", "01", "5,000", "5"}, {V(book, "1R", "C7"), V(book, "1R", "H7"), V(book, "1R", "I7"),
                          V(book, "1R", "H11"), V(book, "1R", "I11"), V(book, "1R", "Q7")})
             ' Each combination list under its own heading: ordered triples and pairs, then unordered ones.
-            Assert.Equal({"01R", "３連単", "  05-04-03", "馬単", "  05-04", "３連複", "  05-04-03", "馬連", "  05-04"},
+            Assert.Equal({"01R", "３連単", "  05-04-03", "馬単", "  05-04", "３連複", "  05-04-03", "馬連", "  05-04", "ワイド", "  05-04"},
                          {V(book, "1R", "B13"), V(book, "1R", "C13"), V(book, "1R", "C14"), V(book, "1R", "D13"), V(book, "1R", "D14"),
-                          V(book, "1R", "F13"), V(book, "1R", "F14"), V(book, "1R", "I13"), V(book, "1R", "I14")})
+                          V(book, "1R", "F13"), V(book, "1R", "F14"), V(book, "1R", "I13"), V(book, "1R", "I14"), V(book, "1R", "J13"), V(book, "1R", "J14")})
             Assert.Equal({"HORSE06", "", "  05-04"}, {V(book, "2R", "C7"), V(book, "2R", "Q7"), V(book, "2R", "D14")})
         End Using
     End Sub
