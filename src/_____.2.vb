@@ -284,11 +284,11 @@ Module シート仔馬
             Sei.Jv_READ(PPk)
             KettoNo = Sei.KettoNo
             MyUma = intVal(Sei.Uma)
-            ' The frame and horse columns are written before the MyUma check.
-            xlApp.ActiveSheet.Range("A" & MyUma + 3).Value = Sei.Wak
-            xlApp.ActiveSheet.Range("B" & MyUma + 3).Value = Sei.Uma
-
+            ' An entry without a horse number (0) writes nothing, as row 3 is the header.
             If MyUma > 0 Then
+                xlApp.ActiveSheet.Range("A" & MyUma + 3).Value = Sei.Wak
+                xlApp.ActiveSheet.Range("B" & MyUma + 3).Value = Sei.Uma
+
                 ProgressBar(PPk)
                 StatusBarText(MyUma.ToString("00 / ") & NN.ToString("00 ") & Sei.Bamei)
                 Uma.Jv_READ(PPk)
@@ -355,12 +355,12 @@ Module シート仔馬
 
                     If AAk >= 5 Then Exit For
                 Next SSk
+
+                d = intVal(Sei.Wak)
+
+                xlApp.ActiveSheet.Range("A" & MyUma + 3).Interior.ColorIndex = Sheet_Color(d)
+                xlApp.ActiveSheet.Range("A" & MyUma + 3).Font.ColorIndex = Sheet_Font(d)
             End If
-
-            d = intVal(Sei.Wak)
-
-            xlApp.ActiveSheet.Range("A" & MyUma + 3).Interior.ColorIndex = Sheet_Color(d)
-            xlApp.ActiveSheet.Range("A" & MyUma + 3).Font.ColorIndex = Sheet_Font(d)
         Next PPk
 
 
