@@ -629,7 +629,7 @@ Module シート特別
                             DoEvents()
                             Sei.Jv_READ(BabaCount)
                             If Koeta = Sei.KettoNo Then
-                                ' RA is read at the same index as SE. Columns 36–39 are filled
+                                ' RA is read at the same index as SE. Columns 35–39 are filled
                                 ' only when both records carry the same DateBabaRace; otherwise
                                 ' they stay blank.
                                 Den.Jv_READ(BabaCount)
@@ -668,7 +668,7 @@ Module シート特別
                                 Distance = Sei.JvDate
                                 .Cells(UmaNum + 6, 34 + (ChokC_Count * 25)).Value = Sei.Baba
                                 '=外表示
-                                If Den.TrackUchiSoto = ("外") Then
+                                If Den.TrackUchiSoto = ("外") And Sei.DateBabaRace = Den.DateBabaRace Then
                                     .Cells(UmaNum + 6, 35 + (ChokC_Count * 25)).Value = "外"
                                 End If
                                 If Sei.DateBabaRace = Den.DateBabaRace Then

@@ -634,7 +634,7 @@ Module シートレース
                             rc = k
                             ' Denj record k is taken as the race of Seij record k. The race
                             ' details below are written only when their DateBabaRace keys agree;
-                            ' otherwise those four cells stay empty.
+                            ' otherwise the 外 mark and those four cells stay empty.
                             Denj.Jv_READ(k)
                             If Chuo = 0 Then
                                 ' When Chuo is 0, column G gets the interval from the latest past
@@ -655,7 +655,7 @@ Module シートレース
                             ' Sheet_Den.
                             .Cells.Item(Wak + 6, 34 + Chuo * 25).Value = Seij.Baba
 
-                            If Denj.TrackUchiSoto = "外" Then
+                            If Denj.TrackUchiSoto = "外" And Seij.DateBabaRace = Denj.DateBabaRace Then
                                 .Cells.Item(Wak + 6, 35 + Chuo * 25).Value = "外"
                             End If
 
