@@ -251,10 +251,10 @@ Module シート仔馬
             If Rec.FileExists = True Then
                 StatusBarText("レコード読込中。。。")
                 Excel_Name = Den.BabaNo & Den.Kyori & Den.TrackCD
-                ' The second test ignores the special-race number, so any record with the same
-                ' course, distance and track code is shown.
+                ' The second test takes the course record (special-race number 0000) of the same
+                ' course, distance and track code.
                 If Excel_Name & Den.TokuNum = Rec.BabaNo & Rec.Kyori & Rec.TrackCD & Rec.TokuNum Or _
-                           Excel_Name & "0000" = Rec.BabaNo & Rec.Kyori & Rec.TrackCD & "0000" Then
+                           Excel_Name & "0000" = Rec.BabaNo & Rec.Kyori & Rec.TrackCD & Rec.TokuNum Then
                     .Range("G3").Value = " " & Rec.RecKubun & " " & Rec.Time & _
                       Chr(10) & " " & Rec.Bamei(1) & Chr(10) & Rec.Kisi(1) & "  " & Rec.Futan(1) & Chr(10) & Rec.JvDate
                 End If

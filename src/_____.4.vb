@@ -331,7 +331,7 @@ Module シート特別
                     .Range("Q5").Value = Rec.Futan(1)
                 End If
                 '=レコード表示
-                If DATE_BABA_RACE & "0000" = Rec.BabaNo & Rec.Kyori & Rec.TrackCD & "0000" Then
+                If DATE_BABA_RACE & "0000" = Rec.BabaNo & Rec.Kyori & Rec.TrackCD & Rec.TokuNum Then
                     .Range("Q1").NumberFormatLocal = "yy/mm/dd"
                     .Range("Q1").Value = Rec.JvDate
                     .Range("Q2").Value = Rec.RecKubun

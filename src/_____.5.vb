@@ -388,9 +388,9 @@ Module シート特馬
         If Rec.FileExists() Then
             Call StatusBarText("レコード読込中。。。")
             TokuRec = Tok.BabaNo & Tok.Kyori & Tok.TrackCD
-            ' The second test adds the same suffix to both sides. It therefore matches whenever
-            ' course, distance and track code agree, whatever the special race number.
-            If TokuRec & Tok.TokuNum() = Rec.BabaNo & Rec.Kyori & Rec.TrackCD & Rec.TokuNum Or TokuRec & "0000" = Rec.BabaNo & Rec.Kyori & Rec.TrackCD & "0000" Then
+            ' The second test takes the course record (special race number 0000) of the same
+            ' course, distance and track code.
+            If TokuRec & Tok.TokuNum() = Rec.BabaNo & Rec.Kyori & Rec.TrackCD & Rec.TokuNum Or TokuRec & "0000" = Rec.BabaNo & Rec.Kyori & Rec.TrackCD & Rec.TokuNum Then
                 With xlSheet
                     .Range("A1").Value = Rec.JvDate
                     .Range("A2").Value = Rec.RecKubun

@@ -230,10 +230,9 @@ Module シート予想
                     .Range("L4").Value = Rec.Kisi(1)
                     .Range("L5").Value = Rec.Futan(1)
                 End If
-                ' With the same three fields on both sides, this block also runs whenever the one
-                ' above did and writes the same values. So the record fills L1:L5 whenever BabaNo,
-                ' Kyori and TrackCD match.
-                If InfoTrack & "0000" = Rec.BabaNo & Rec.Kyori & Rec.TrackCD & "0000" Then
+                ' The course record (special number 0000) of the same BabaNo, Kyori and TrackCD
+                ' fills L1:L5 as well.
+                If InfoTrack & "0000" = Rec.BabaNo & Rec.Kyori & Rec.TrackCD & Rec.TokuNum Then
                     .Range("Q1").NumberFormatLocal = "yy/mm/dd"
                     .Range("L1").Value = Rec.JvDate
                     .Range("L2").Value = Rec.RecKubun

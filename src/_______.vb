@@ -318,10 +318,10 @@ Module シートレース
                 wksheet.Range("Q5").Value = Rec.Futan(1)
             End If
 
-            ' This compares only track, distance and track code, so it also holds whenever the
-            ' test above holds, and it then rewrites Q1:Q5 with the date format. It also matches
-            ' records whose TokuNum differs.
-            If retLineX & "0000" = Rec.BabaNo & Rec.Kyori & Rec.TrackCD & "0000" Then
+            ' The course record (TokuNum 0000) of the same track, distance and track code; for an
+            ' ordinary race (TokuNum 0000) this holds whenever the test above holds, and it then
+            ' rewrites Q1:Q5 with the date format.
+            If retLineX & "0000" = Rec.BabaNo & Rec.Kyori & Rec.TrackCD & Rec.TokuNum Then
                 wksheet.Range("Q1").NumberFormatLocal = "yy/mm/dd"
                 wksheet.Range("Q1").Value = Rec.JvDate
                 wksheet.Range("Q2").Value = Rec.RecKubun

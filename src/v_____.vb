@@ -647,11 +647,10 @@ Module シート馬毎
             If Rec.FileExists Then
                 StatusBarText("レコード読込中。。。")
                 Rec_Keys = Den.BabaNo & Den.Kyori & Den.TrackCD
-                ' The second comparison drops TokuNum from both sides. Any record with the same
-                ' BabaNo, Kyori and TrackCD is therefore written, whether or not the special
-                ' number matches.
+                ' The second comparison takes the course record (TokuNum 0000) of the same BabaNo,
+                ' Kyori and TrackCD.
                 If Rec_Keys & Den.TokuNum = Rec.BabaNo & Rec.Kyori & Rec.TrackCD & Rec.TokuNum Or
-                Rec_Keys & "0000" = Rec.BabaNo & Rec.Kyori & Rec.TrackCD & "0000" Then
+                Rec_Keys & "0000" = Rec.BabaNo & Rec.Kyori & Rec.TrackCD & Rec.TokuNum Then
                     .Range("A1").Value = Rec.JvDate
                     .Range("A2").Value = Rec.RecKubun
                     .Range("A3").Value = Rec.Time

@@ -47,7 +47,7 @@ Public Class SpecialAndStaffExportTests
         WriteLines(Data("TCOV", "RA.jra"), runs.Select(Function(r) Rec(1270, 1, "RA7", 12, Mid(r, 2) & "060508", 26, "11",
                    698, "3000", 706, "51", 882, "01")).ToArray())
         WriteLines(Data("TCOV", "UM.jra"), horses.ToArray())
-        WriteLines(Data("TCOV", "RC.txt"), Rec(499, 1, "RC", 13, "20091227", 21, "06", 96, "2000172", 103, "2002"))
+        WriteLines(Data("TCOV", "RC.txt"), Rec(499, 1, "RC", 13, "20091227", 21, "06", 29, "0000", 96, "2000172", 103, "2002"))
         f.ListBox1.SelectedIndex = item
         Call New vTOK().Excel_ListView(DenPath & "TCOV\TK.txt")
     End Sub
