@@ -251,10 +251,10 @@ Module シート仔馬
             If Rec.FileExists = True Then
                 StatusBarText("レコード読込中。。。")
                 Excel_Name = Den.BabaNo & Den.Kyori & Den.TrackCD
-                ' The second test ignores the special-race number, so any record with the same
-                ' course, distance and track code is shown.
+                ' The second test takes the course record (special-race number 0000) of the same
+                ' course, distance and track code.
                 If Excel_Name & Den.TokuNum = Rec.BabaNo & Rec.Kyori & Rec.TrackCD & Rec.TokuNum Or _
-                           Excel_Name & "0000" = Rec.BabaNo & Rec.Kyori & Rec.TrackCD & "0000" Then
+                           Excel_Name & "0000" = Rec.BabaNo & Rec.Kyori & Rec.TrackCD & Rec.TokuNum Then
                     .Range("G3").Value = " " & Rec.RecKubun & " " & Rec.Time & _
                       Chr(10) & " " & Rec.Bamei(1) & Chr(10) & Rec.Kisi(1) & "  " & Rec.Futan(1) & Chr(10) & Rec.JvDate
                 End If
@@ -284,11 +284,11 @@ Module シート仔馬
             Sei.Jv_READ(PPk)
             KettoNo = Sei.KettoNo
             MyUma = intVal(Sei.Uma)
-            ' The frame and horse columns are written before the MyUma check.
-            xlApp.ActiveSheet.Range("A" & MyUma + 3).Value = Sei.Wak
-            xlApp.ActiveSheet.Range("B" & MyUma + 3).Value = Sei.Uma
-
+            ' An entry without a horse number (0) writes nothing, as row 3 is the header.
             If MyUma > 0 Then
+                xlApp.ActiveSheet.Range("A" & MyUma + 3).Value = Sei.Wak
+                xlApp.ActiveSheet.Range("B" & MyUma + 3).Value = Sei.Uma
+
                 ProgressBar(PPk)
                 StatusBarText(MyUma.ToString("00 / ") & NN.ToString("00 ") & Sei.Bamei)
                 Uma.Jv_READ(PPk)
@@ -355,12 +355,12 @@ Module シート仔馬
 
                     If AAk >= 5 Then Exit For
                 Next SSk
+
+                d = intVal(Sei.Wak)
+
+                xlApp.ActiveSheet.Range("A" & MyUma + 3).Interior.ColorIndex = Sheet_Color(d)
+                xlApp.ActiveSheet.Range("A" & MyUma + 3).Font.ColorIndex = Sheet_Font(d)
             End If
-
-            d = intVal(Sei.Wak)
-
-            xlApp.ActiveSheet.Range("A" & MyUma + 3).Interior.ColorIndex = Sheet_Color(d)
-            xlApp.ActiveSheet.Range("A" & MyUma + 3).Font.ColorIndex = Sheet_Font(d)
         Next PPk
 
 

@@ -230,10 +230,9 @@ Module シート予想
                     .Range("L4").Value = Rec.Kisi(1)
                     .Range("L5").Value = Rec.Futan(1)
                 End If
-                ' With the same three fields on both sides, this block also runs whenever the one
-                ' above did and writes the same values. So the record fills L1:L5 whenever BabaNo,
-                ' Kyori and TrackCD match.
-                If InfoTrack & "0000" = Rec.BabaNo & Rec.Kyori & Rec.TrackCD & "0000" Then
+                ' The course record (special number 0000) of the same BabaNo, Kyori and TrackCD
+                ' fills L1:L5 as well.
+                If InfoTrack & "0000" = Rec.BabaNo & Rec.Kyori & Rec.TrackCD & Rec.TokuNum Then
                     .Range("Q1").NumberFormatLocal = "yy/mm/dd"
                     .Range("L1").Value = Rec.JvDate
                     .Range("L2").Value = Rec.RecKubun
@@ -402,13 +401,15 @@ Module シート予想
                 Next n
                 ' ワイド・馬連
                 HeadDen = 8 + Tousu : HeadWide = HeadDen
-                ' Pairs with n below k give 6 rows in column I. Triples in rising order give the
-                ' 10 sets of three among picks 1 to 5 in column F.
+                ' Pairs with n below k give 6 rows in column I, and the same pairs under ワイド in
+                ' column J. Triples in rising order give the 10 sets of three among picks 1 to 5 in
+                ' column F.
                 For n = 1 To Math.Min(3, Tousu)                                            ' 今回は９ワイド
                     For k = 1 To Math.Min(4, Tousu)
                         If n < k Then
                             HeadWide += 1
                             .Range("I" & HeadWide).Value = "  " & Win5Info(n, 3) & "-" & Win5Info(k, 3)
+                            .Range("J" & HeadWide).Value = "  " & Win5Info(n, 3) & "-" & Win5Info(k, 3)
                         End If
                         For l = 1 To Math.Min(5, Tousu)
                             If n < k And n < l And k < l Then                   ' 着順指定

@@ -318,10 +318,10 @@ Module シートレース
                 wksheet.Range("Q5").Value = Rec.Futan(1)
             End If
 
-            ' This compares only track, distance and track code, so it also holds whenever the
-            ' test above holds, and it then rewrites Q1:Q5 with the date format. It also matches
-            ' records whose TokuNum differs.
-            If retLineX & "0000" = Rec.BabaNo & Rec.Kyori & Rec.TrackCD & "0000" Then
+            ' The course record (TokuNum 0000) of the same track, distance and track code; for an
+            ' ordinary race (TokuNum 0000) this holds whenever the test above holds, and it then
+            ' rewrites Q1:Q5 with the date format.
+            If retLineX & "0000" = Rec.BabaNo & Rec.Kyori & Rec.TrackCD & Rec.TokuNum Then
                 wksheet.Range("Q1").NumberFormatLocal = "yy/mm/dd"
                 wksheet.Range("Q1").Value = Rec.JvDate
                 wksheet.Range("Q2").Value = Rec.RecKubun
@@ -634,7 +634,7 @@ Module シートレース
                             rc = k
                             ' Denj record k is taken as the race of Seij record k. The race
                             ' details below are written only when their DateBabaRace keys agree;
-                            ' otherwise those four cells stay empty.
+                            ' otherwise the 外 mark and those four cells stay empty.
                             Denj.Jv_READ(k)
                             If Chuo = 0 Then
                                 ' When Chuo is 0, column G gets the interval from the latest past
@@ -655,7 +655,7 @@ Module シートレース
                             ' Sheet_Den.
                             .Cells.Item(Wak + 6, 34 + Chuo * 25).Value = Seij.Baba
 
-                            If Denj.TrackUchiSoto = "外" Then
+                            If Denj.TrackUchiSoto = "外" And Seij.DateBabaRace = Denj.DateBabaRace Then
                                 .Cells.Item(Wak + 6, 35 + Chuo * 25).Value = "外"
                             End If
 
