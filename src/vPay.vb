@@ -162,9 +162,9 @@ Public Class vPay
 
                 'データを読み込む
                 JraText = fs.ReadLine
-                t = CInt(Tosu())
 
                 If Not JraText.Trim = "" Then
+                    t = intVal(Tosu())
 
                     ' Items are only added after the Clear, so kaz always equals the index of the
                     ' item just added. The subitem order fixes the list columns, and the empty

@@ -132,7 +132,8 @@ Public Class ConversionListTests
                                  Rec(1270, 1, "RA", 12, "2015010506", 22, "0101", 26, "12", 593, "JOKEN", 635, "005",
                                      698, "1200", 706, "23", 874, "1610", 882, "12"))
         WriteLines(den & "H1.txt", Rec(40, 1, "H1", 12, "2015010506", 22, "0101", 26, "1116"))
-        WriteLines(den & "HR.txt", Rec(40, 1, "HR", 12, "2015010506", 22, "0101", 26, "1216"))
+        ' A blank line, as files from earlier downloads have after each record, lists nothing.
+        WriteLines(den & "HR.txt", Rec(40, 1, "HR", 12, "2015010506", 22, "0101", 26, "1216"), "")
         WriteLines(den & "O1.txt", Rec(40, 1, "O1", 12, "2015010506", 22, "0101", 26, "1101051525", 36, "16"))
         WriteLines(data & "TCOV/TK.txt", TK("2015020105", "TOKU1", H1, H2))
         f.NumericUpDown1.Value = 2015
