@@ -15,6 +15,11 @@ Public Class vRec
 		JraFile = False
 		If System.IO.File.Exists(YomiFile) = True Then
 			objSR = New System.IO.StreamReader(YomiFile, System.Text.Encoding.Default)
+			' The whole file becomes the current record.
+			JraText = objSR.ReadToEnd()
+			RecText = 受渡.MidB(JraText, 110, 390)
+			objSR.Close()
+			JraFile = True
 		End If
 	End Sub
 	Sub Jv_Open(ByVal Yomi As String)
@@ -175,7 +180,7 @@ Public Class vRec
 		Bamei = 受渡.MidB(RecText, (Index3 * 130 - 119), 36).Trim
 	End Function
 	Public Function UmaKigo(ByVal Index3 As Integer) As String
-		UmaKigo = 受渡.MidB(RecText, (Index3 * 130 - 129), 10)
+		UmaKigo = 受渡.MidB(RecText, (Index3 * 130 - 83), 2)
 	End Function
 	Public Function Sex(ByVal Index3 As Integer) As String
 		Sex = 受渡.MidB(RecText, (Index3 * 130 - 81), 1)
@@ -184,7 +189,7 @@ Public Class vRec
 		ChokCode = 受渡.MidB(RecText, (Index3 * 130 - 80), 5)
 	End Function
 	Public Function Chok(ByVal Index3 As Integer) As String
-		Chok = 受渡.MidB(RecText, (Index3 * 130 - 129), 10)
+		Chok = 受渡.MidB(RecText, (Index3 * 130 - 75), 34).Trim
 	End Function
 	Public Function Futan(ByVal Index3 As Integer) As String
 		Dim strRet As String = 受渡.MidB(RecText, Index3 * 130 - 41, 3)

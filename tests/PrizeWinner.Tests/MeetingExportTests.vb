@@ -176,6 +176,14 @@ Public Class MeetingExportTests
         End Using
     End Sub
 
+    <Fact>
+    Sub CourseRecordFileOpensWholeAndGivesEachHorsesSymbolAndTrainer()
+        WriteLines(Path.Combine(NewFolders(), "data", "RC.txt"), Rec(501, 1, "RC1", 110, "2012100001HORSE01", 156, "031" & "01001TRAINER ONE"))
+        Dim rc As New vRec
+        rc.Jv_Open_AUTO("RC")
+        Assert.Equal({"HORSE01", "03", "TRAINER ONE"}, {rc.Bamei(1), rc.UmaKigo(1), rc.Chok(1)})
+    End Sub
+
     ''' <summary>Ticks or clears ３連複 and ３連単 in the オッズ式別 list, as a click does.</summary>
     Private Shared Sub Trios(f As frmMain, tick As Boolean)
         f.CheckedListBox1.SelectedIndex = -1
