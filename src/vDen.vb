@@ -36,6 +36,10 @@ Public Class vDen
         If File.Exists(fileName) Then
 
             tStreamReader = New StreamReader(fileName, System.Text.Encoding.Default)
+            ' The whole file becomes the current record, as in JV_KAISAI_INFO.
+            DenText = tStreamReader.ReadToEnd
+            tStreamReader.Close()
+            JraFile = True
 
         End If
 

@@ -14,6 +14,10 @@ Public Class vUma
         JraFile = False
         If IO.File.Exists(sn) = True Then
             Dim sr As New IO.StreamReader(sn, System.Text.Encoding.Default)
+            ' The whole file becomes the current record.
+            JraText = sr.ReadToEnd()
+            sr.Close()
+            JraFile = True
         End If
     End Sub
 
