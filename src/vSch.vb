@@ -101,7 +101,7 @@ Public Class vSch
 
     Public Function MakeDate() As String
         Dim s As String
-        s = Mid(JraText, 1, 4) & "/" & Mid(JraText, 5, 2) & "/" & MidB(JraText, 7, 2)
+        s = Mid(JraText, 4, 4) & "/" & Mid(JraText, 8, 2) & "/" & MidB(JraText, 10, 2)
         Return s          '作成データー
     End Function
 

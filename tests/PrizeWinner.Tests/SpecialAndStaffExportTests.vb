@@ -190,4 +190,11 @@ Public Class SpecialAndStaffExportTests
             Assert.Equal("平場", Cell(book, "ｽｹｼﾞｭｰﾙ", "F3"))
         End Using
     End Sub
+
+    <Fact>
+    Sub ScheduleRecordGivesItsCreationDate()
+        Dim sch As New vSch
+        sch.Jv_DATA(Rec(380, 1, "YS1", 4, "20131220", 12, "20140105"))
+        Assert.Equal("2013/12/20", sch.MakeDate())
+    End Sub
 End Class
