@@ -385,7 +385,7 @@ Public Class vSei
     End Function
 
     Public Function Zogen() As String
-        Select Case ZogenSa()
+        Select Case MidB(JraText, 329, 3)
             Case "   " : Return ""
             Case "999" : Return ""
             ' The sign is "+" unless the field is "-", and Val drops leading zeros. So "-" with

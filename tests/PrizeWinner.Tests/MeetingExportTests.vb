@@ -19,13 +19,13 @@ Public Class MeetingExportTests
                  888, "111", 970, "355471345470")
     End Function
 
-    ''' <summary>A runner; place 0 is a card without results.</summary>
+    ''' <summary>A runner; place 0 is a card without results. The third has no weight change.</summary>
     Private Shared Function SE(k As String, uma As Integer, horse As Integer, place As Integer) As String
         Dim s As String = Rec(555, 1, "SE" & If(place > 0, "7", "2"), 12, k, 28, uma & uma.ToString("00"), 31, Ketto(horse),
                             41, "HORSE" & horse.ToString("00"), 79, "1101031" & "01001TRAINER", 289, "560   0", 297, "01001     JOCKEY", 323, "0")
         If place = 0 Then Return s
         Dim p As String = place.ToString("00")
-        Return Rec(555, 1, s, 325, "480+0040" & p & p & "  134" & place, 352, "01020304", 360, "00" & p & p & p, 391, "345", 532, "-002", 551, p & (place Mod 4 + 1))
+        Return Rec(555, 1, s, 325, "480" & If(place = 3, "    ", "+004") & "0" & p & p & "  134" & place, 352, "01020304", 360, "00" & p & p & p, 391, "345", 532, "-002", 551, p & (place Mod 4 + 1))
     End Function
 
     Private Shared Function Ketto(horse As Integer) As String
@@ -112,8 +112,8 @@ Public Class MeetingExportTests
             ' Horse 1: 5th, two past runs at 東京 (the latest two weeks before), value 1000 ranked 5th.
             Assert.Equal({"HORSE01", "5", "2週", "東京", "東京", "5", "1,000"}, {V(book, "1R", "C7"), V(book, "1R", "T7"), V(book, "1R", "G7"),
                          V(book, "1R", "AH7"), V(book, "1R", "BG7"), V(book, "1R", "L7"), V(book, "1R", "M7")})
-            ' Horse 3 came from behind (code 4).
-            Assert.Equal({"追", "HORSE06", "", "東京"}, {V(book, "1R", "Y9"), V(book, "2R", "C7"), V(book, "2R", "T7"), V(book, "2R", "AH7")})
+            ' Horse 3 came from behind (code 4) and has no weight change.
+            Assert.Equal({"追", "", " +4", "HORSE06", "", "東京"}, {V(book, "1R", "Y9"), V(book, "1R", "I9"), V(book, "1R", "I7"), V(book, "2R", "C7"), V(book, "2R", "T7"), V(book, "2R", "AH7")})
             ' The results row of race 1 lists the first five horses in finishing order.
             Assert.Equal({"2015/01/05", "5", "4", "1"}, {V(book, "成績", "A2"), V(book, "成績", "AA2"), V(book, "成績", "AB2"), V(book, "成績", "AE2")})
             Assert.Equal("", V(book, "成績", "A3"))
