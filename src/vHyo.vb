@@ -595,6 +595,7 @@ Public Class vHyo
         ' x is expected to hold three 2-digit horse numbers, first one lowest.
         If Len(x) <> 6 Then
             Yods = 0
+            Exit Function
         End If
 
         k = CInt(Left(x, 2))

@@ -184,6 +184,17 @@ Public Class MeetingExportTests
         Assert.Equal({"HORSE01", "03", "TRAINER ONE"}, {rc.Bamei(1), rc.UmaKigo(1), rc.Chok(1)})
     End Sub
 
+    <Fact>
+    Sub TrioVotesByHorseNumbersNameNoOtherTrioForANumberOfThreeDigits()
+        Dim file As String = Path.Combine(NewFolders(), "H1.txt")
+        WriteLines(file, H1(Key("20150105", "06", 1)))
+        Dim hyo As New vHyo
+        hyo.Jv_Open(file)
+        hyo.Jv_READ(1)
+        Assert.Equal("00000000700", hyo.Fuk3(3, 2, 1))
+        Assert.Throws(Of ArgumentException)(Function() hyo.Fuk3(1, 2, 150))
+    End Sub
+
     ''' <summary>Ticks or clears ３連複 and ３連単 in the オッズ式別 list, as a click does.</summary>
     Private Shared Sub Trios(f As frmMain, tick As Boolean)
         f.CheckedListBox1.SelectedIndex = -1
