@@ -105,7 +105,7 @@ Public Class vHyo
                 If JraText.Trim <> "" Then
                     ' Each line becomes JraText before the accessors run, so Baba, RaceNo, Date8
                     ' and the rest read that line. t is set here and in Jv_READ for Wakjun.
-                    t = Tosu()
+                    t = intVal(Tosu())
                     .Items.Add(Baba)
                     ' ix counts only added items, because blank lines are skipped, so it stays
                     ' equal to the new item's index.
