@@ -41,6 +41,7 @@ Public Class vHyo3
     Public Sub Jv_READ(ByVal Yomi As String)
         If JraFile Then
 
+            strHyoTan3 = ""
             For i As Integer = 1 To kz
                 JraText = strData(i)
                 ' The key is year, month, day, venue and race, 12 characters in all, so Yomi must
@@ -49,10 +50,11 @@ Public Class vHyo3
                     ' The vote block holds 4896 entries of 21 characters (4896 * 21 = 102816), one
                     ' for each ordered trifecta of 18 horses (18 * 17 * 16). JraText stays on the
                     ' matched record, so the other accessors describe it. With no match,
-                    ' strHyoTan3 keeps its previous contents.
+                    ' strHyoTan3 and JraText are left empty.
                     strHyoTan3 = Mid(JraText, 51, 102816)
                     Exit For
                 End If
+                JraText = ""
             Next i
 
         End If
@@ -62,6 +64,7 @@ Public Class vHyo3
     Public Sub Jv_Close()
 
         If JraFile Then
+            kz = 0
             strData = Nothing
             strData = Nothing
             JraFile = False
