@@ -131,7 +131,7 @@ Public Class vHyo
         strDay = Year() & "/" & Month() & "/" & Day()
         ' The date is rebuilt as year/month/day text and parsed by Weekday, and the abbreviated
         ' day name is wrapped in parentheses.
-        Week = "(" & WeekdayName(Weekday(strDay, FirstDayOfWeek.Sunday), True, FirstDayOfWeek.System) & ")"
+        Week = "(" & WeekdayName(Weekday(strDay, FirstDayOfWeek.Sunday), True, FirstDayOfWeek.Sunday) & ")"
     End Function
     Public Function JvDate() As String
         JvDate = Year() & "/" & Month() & "/" & Day()

@@ -127,7 +127,7 @@ Public Class vHyo3
         strDate = Year() & "/" & Month() & "/" & Day()
         ' CDate parses the yyyy/mm/dd text, so a blank date throws. The weekday name follows the
         ' current culture.
-        strDate = "(" & WeekdayName(Weekday(CDate(strDate)), True) & ")"
+        strDate = "(" & WeekdayName(Weekday(CDate(strDate)), True, FirstDayOfWeek.Sunday) & ")"
 
         Return strDate
 

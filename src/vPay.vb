@@ -198,7 +198,7 @@ Public Class vPay
         ' CDate parses this "yyyy/mm/dd" text with the current culture before the weekday is
         ' taken.
         str = Year() & "/" & Month() & "/" & Day()
-        str = "(" & WeekdayName(Weekday(CDate(str), FirstDayOfWeek.Sunday), True, FirstDayOfWeek.System) & ")"
+        str = "(" & WeekdayName(Weekday(CDate(str), FirstDayOfWeek.Sunday), True, FirstDayOfWeek.Sunday) & ")"
 
         Return str
 
