@@ -68,10 +68,10 @@ Public Class vChok
         Return "("
     End Function
     Public Function JvDate() As String   'Jraの年月日
-        Return MidB(JraText, 1, 1)
+        Return MidB(JraText, 4, 8)
     End Function
     Public Function Date8() As String
-        Return MidB(JraText, 3, 1)
+        Return MidB(JraText, 4, 8)
     End Function
     Public Function RecordSpec() As String  'レコード種別ID "UM"
         Return MidB(JraText, 1, 2)
