@@ -105,7 +105,7 @@ Public Class vHyo
                 If JraText.Trim <> "" Then
                     ' Each line becomes JraText before the accessors run, so Baba, RaceNo, Date8
                     ' and the rest read that line. t is set here and in Jv_READ for Wakjun.
-                    t = Tosu()
+                    t = intVal(Tosu())
                     .Items.Add(Baba)
                     ' ix counts only added items, because blank lines are skipped, so it stays
                     ' equal to the new item's index.
@@ -131,7 +131,7 @@ Public Class vHyo
         strDay = Year() & "/" & Month() & "/" & Day()
         ' The date is rebuilt as year/month/day text and parsed by Weekday, and the abbreviated
         ' day name is wrapped in parentheses.
-        Week = "(" & WeekdayName(Weekday(strDay, FirstDayOfWeek.Sunday), True, FirstDayOfWeek.System) & ")"
+        Week = "(" & WeekdayName(Weekday(strDay, FirstDayOfWeek.Sunday), True, FirstDayOfWeek.Sunday) & ")"
     End Function
     Public Function JvDate() As String
         JvDate = Year() & "/" & Month() & "/" & Day()
@@ -595,6 +595,7 @@ Public Class vHyo
         ' x is expected to hold three 2-digit horse numbers, first one lowest.
         If Len(x) <> 6 Then
             Yods = 0
+            Exit Function
         End If
 
         k = CInt(Left(x, 2))

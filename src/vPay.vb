@@ -162,9 +162,9 @@ Public Class vPay
 
                 'データを読み込む
                 JraText = fs.ReadLine
-                t = CInt(Tosu())
 
                 If Not JraText.Trim = "" Then
+                    t = intVal(Tosu())
 
                     ' Items are only added after the Clear, so kaz always equals the index of the
                     ' item just added. The subitem order fixes the list columns, and the empty
@@ -198,7 +198,7 @@ Public Class vPay
         ' CDate parses this "yyyy/mm/dd" text with the current culture before the weekday is
         ' taken.
         str = Year() & "/" & Month() & "/" & Day()
-        str = "(" & WeekdayName(Weekday(CDate(str), FirstDayOfWeek.Sunday), True, FirstDayOfWeek.System) & ")"
+        str = "(" & WeekdayName(Weekday(CDate(str), FirstDayOfWeek.Sunday), True, FirstDayOfWeek.Sunday) & ")"
 
         Return str
 
