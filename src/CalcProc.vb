@@ -163,7 +163,7 @@ Module 計算
 
         RenUma = RenStr3(No1, No2, No3)
 
-        If Len(RenUma) <> 6 Then Yods = 0
+        If Len(RenUma) <> 6 Then Yods = 0 : Exit Function
         WkUma1 = CInt(Left(RenUma, 2))
         WkUma2 = CDbl(Mid(RenUma, 3, 2)) - WkUma1
         WkUma3 = CDbl(Right(RenUma, 2)) - WkUma1

@@ -421,7 +421,7 @@ Public Class vSanFuk
         Week = Year() & "/" & Month() & "/" & Day()
         ' Weekday parses the date string, which is then replaced by its short weekday name in
         ' parentheses.
-        Week = "(" & WeekdayName(Weekday(Week), True) & ")"
+        Week = "(" & WeekdayName(Weekday(Week), True, FirstDayOfWeek.Sunday) & ")"
 
     End Function
     Public Function JvDate() As String
@@ -830,6 +830,7 @@ Public Class vSanFuk
         S = RenStr3(No1, No2, No3)
         If Len(S) <> 6 Then
             Yods = 0
+            Exit Function
         End If
         No = Left(S, 2)
         Yd1 = Mid(S, 3, 2) - No

@@ -296,7 +296,7 @@ Public Class vSanTan
         Dim sDow As String
         sDow = Year() & "/" & Month() & "/" & Day()
         ' The day name comes from the current culture's abbreviated names.
-        sDow = "(" & WeekdayName(Weekday(sDow, vbSunday), True) & ")"
+        sDow = "(" & WeekdayName(Weekday(sDow, vbSunday), True, FirstDayOfWeek.Sunday) & ")"
         Return sDow
     End Function
 
