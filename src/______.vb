@@ -23,6 +23,7 @@ Module シート調教師
         ' cleared.
         If System.IO.File.Exists(AppPath() & "\" & "PrizeWinner.xlsm") = False Then
             MsgBox("ファイルが見つかりません", MsgBoxStyle.Critical)
+            MessageBox.Show("ファイルが見つかりません", SoftText, MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
         frmMain.ToolStripStatusLabel4.Text = ""
@@ -128,6 +129,7 @@ Module シート調教師
             Next
 
             StatusBarText("距離別　本年。。。")
+            StatusBarText("平地　障害。。。")
             Columns = {"", "芝1600下　本年", "芝2200下　本年", "芝2200超　本年",
                            "ダ1600下　本年", "ダ2200下　本年", "ダ2200超　本年"}
             For Index = 1 To 6

@@ -24,6 +24,7 @@ Module シート騎手
 
         If IO.File.Exists(受渡.AppPath & "\PrizeWinner.xlsm") = False Then
             MsgBox("ファイルが見つかりません", vbCritical)
+            System.Windows.Forms.MessageBox.Show("ファイルが見つかりません", オープン.SoftText, MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
 
@@ -131,6 +132,7 @@ Module シート騎手
             Loop
             '-----------------------------------------------------------------------------
             Call StatusBarText("距離別　本年。。。")
+            Call StatusBarText("平地　障害。。。")
             Titol = {"", "芝1600下　本年", "芝2200下　本年", "芝2200超　本年", _
                         "ダ1600下　本年", "ダ2200下　本年", "ダ2200超　本年"}
             i = 1
