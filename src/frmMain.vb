@@ -4,7 +4,7 @@ Imports JVDTLabLib
 Public Class frmMain
 
     ' ウインドウサイズ変更
-    Private Sub frmExcel_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
+    Private Sub frmMain_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
         ' Only the Normal window state reaches the size rules below.
         If Me.WindowState = FormWindowState.Minimized Then Exit Sub
         If Me.WindowState = FormWindowState.Maximized Or Me.WindowState = FormWindowState.Minimized Then Exit Sub
@@ -17,7 +17,7 @@ Public Class frmMain
 
     End Sub
 
-    Private Sub frmExcel_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub frmMain_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ' Location and height go into appSettings before Confing_Close runs, and Load reads them
         ' back.
         appSettings.Location = Me.Location
@@ -30,7 +30,7 @@ Public Class frmMain
         End
     End Sub
 
-    Private Sub frmExcel_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' This runs before anything below reads appSettings, DenPath or xlsPath.
         Confing_Open()
         Main()

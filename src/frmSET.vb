@@ -2,7 +2,7 @@ Imports Microsoft.Office.Interop
 
 Public Class frmSET
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmSET_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.Text = "初期設定"
         GroupBox1.Text = "JRA-VANデータ保存先"
         GroupBox2.Text = "Excelファイル保存先"

@@ -74,7 +74,7 @@ Public Class SettingsTests
         Dim before As String = DenPath
         Try
             Using d As New frmSET
-                Raise(d, "Form1_Load")
+                Raise(d, "frmSET_Load")
                 Assert.Equal(before, d.TextBox1.Text)
                 d.TextBox1.Text = root & "/new"
                 d.CheckBox2.Checked = True
@@ -83,7 +83,7 @@ Public Class SettingsTests
             Assert.Equal(before, DenPath)
             Assert.True(appSettings.ExcelStart)
             Using d As New frmSET
-                Raise(d, "Form1_Load")
+                Raise(d, "frmSET_Load")
                 d.TextBox1.Text = root & "/new"
                 d.TextBox2.Text = root & "/books"
                 Raise(d, "Button4_Click")
@@ -129,7 +129,7 @@ Public Class SettingsTests
     Sub ShownWindowKeepsAWidthAndAMinimumHeightThatHoldEveryControl()
         ' A window of its own, shown as the program shows it, without Load (which runs Main).
         Dim f As New frmMain
-        GetType(Form).GetEvent("Load").RemoveEventHandler(f, [Delegate].CreateDelegate(GetType(EventHandler), f, "frmExcel_Load"))
+        GetType(Form).GetEvent("Load").RemoveEventHandler(f, [Delegate].CreateDelegate(GetType(EventHandler), f, "frmMain_Load"))
         f.Show()
         Try
             f.Size = New Drawing.Size(300, 300)
