@@ -306,13 +306,7 @@ Public Class SetConfing
 #End Region
 
     Private Shared Function GetSettingPath_OLD() As String
-        Dim FileName As String
-        Dim sPATH As String
-
-        FileName = ""
-
-        sPATH = FileName
-        Return sPATH
+        Return ""
     End Function
 
     ''' <summary>
@@ -320,11 +314,7 @@ Public Class SetConfing
     ''' D:\Tools\PrizeWinner.ini.config. The program folder must be writable or both savers throw.
     ''' </summary>
     Private Shared Function GetSettingPath() As String
-        Dim FileName As String
-
-        FileName = オープン.SoftName
-
         'アプリケーションのパスを取得する
-        Return My.Application.Info.DirectoryPath & "\" & FileName & ".ini.config"
+        Return My.Application.Info.DirectoryPath & "\" & オープン.SoftName & ".ini.config"
     End Function
 End Class

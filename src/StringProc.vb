@@ -80,11 +80,9 @@ Module 受渡
         StrKazu = Wk
     End Function
     Function Dec(ByVal Index As String) As String
-        Dim Wk As String
         ' Reads Index as hexadecimal. The trailing & makes it a Long, so "FFFF" stays 65535. "1A"
         ' gives "26" and "5" gives "05".
-        Wk = Format(Val("&H" & Trim(Index) & "&"), "00")
-        Dec = Wk
+        Dec = Format(Val("&H" & Trim(Index) & "&"), "00")
     End Function
     Public Function AppPath() As String
         Dim strPath As String
@@ -164,7 +162,7 @@ Module 受渡
         Exit Function
     End Function
     Public Function dblVal(ByVal Moji As String) As Double
-        dblVal = CDbl(Val(Moji))
+        dblVal = Val(Moji)
         Exit Function
     End Function
     Public Function cVal(ByVal Moji As String) As Double

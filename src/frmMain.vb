@@ -293,11 +293,10 @@ Public Class frmMain
         With ListView1
             .Items.Clear()
             For Each FileGet As String In Directory.GetFiles(mDen, mFIL)
-                Dim cD As String = FileGet
                 If ComboBox1.SelectedIndex > 0 Then
                     ' mYY is reused for the file name here, so inside the loop it no longer holds
                     ' the year.
-                    mYY = Path.GetFileName(cD)
+                    mYY = Path.GetFileName(FileGet)
                     If cLeft(mYY, 6) = mMD Then
                         ' InStr is 1-based, so subtracting 1 gives the length of the text before
                         ' "RA.txt". The item shown is the file name without that suffix.
@@ -305,7 +304,7 @@ Public Class frmMain
                         .Items.Add(mYY)
                     End If
                 Else
-                    mYY = Path.GetFileName(cD)
+                    mYY = Path.GetFileName(FileGet)
                     mYY = cLeft(mYY, InStr(mYY, "RA.txt") - 1)
                     .Items.Add(mYY)
                 End If
@@ -419,8 +418,7 @@ Public Class frmMain
         ' This only checks that at least one *KS.txt exists; the user picks the file in the
         ' dialog.
         For Each FileGet As String In Directory.GetFiles(mDen, "*KS.txt")
-            Dim cD As String = FileGet
-            mFIL = Path.GetFileName(cD) : Exit For
+            mFIL = Path.GetFileName(FileGet) : Exit For
         Next
 
         If mFIL = "" Then Exit Sub
@@ -441,8 +439,7 @@ Public Class frmMain
         ' This only checks that at least one *CH.txt exists; the user picks the file in the
         ' dialog.
         For Each FileGet As String In Directory.GetFiles(mDen, "*CH.txt")
-            Dim cD As String = FileGet
-            mFIL = Path.GetFileName(cD) : Exit For
+            mFIL = Path.GetFileName(FileGet) : Exit For
         Next
 
         If mFIL = "" Then Exit Sub
