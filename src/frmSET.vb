@@ -59,7 +59,7 @@ Public Class frmSET
     Private Sub Button3_Click(sender As System.Object, e As System.EventArgs) Handles Button3.Click
 
         Dim xls As Excel.Application
-        Dim dcls As Double
+        Dim xlsVersion As Double
         Dim xmsg As String
         ' Every running Excel is killed without saving, as the button text warns, so only the new
         ' instance is left to report its version.
@@ -78,7 +78,7 @@ Public Class frmSET
 
         ' The version is kept here because this instance is killed below and xls can no longer be
         ' queried.
-        dcls = cVal(xls.Application.Version)
+        xlsVersion = cVal(xls.Application.Version)
         xmsg = "自動起動で使用できます"
         ' Below version 12, automatic start is reported as unusable and the old-version box is
         ' checked, which also updates appSettings.ExcelStart.
@@ -97,7 +97,7 @@ Public Class frmSET
 
         ' For old versions, Excel is started by file association, and the running instance's
         ' version decides the message.
-        If dcls < 12 Then
+        If xlsVersion < 12 Then
             Process.Start("Excel")
             If シートエクセル.Excel_Start_Check() Then
                 xls = CType(GetObject(, "Excel.Application"), Excel.Application)
