@@ -4,7 +4,7 @@ Imports JVDTLabLib
 Public Class frmMain
 
     ' ウインドウサイズ変更
-    Private Sub frmExcel_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
+    Private Sub frmMain_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
         ' Only the Normal window state reaches the size rules below.
         If Me.WindowState = FormWindowState.Minimized Then Exit Sub
         If Me.WindowState = FormWindowState.Maximized Or Me.WindowState = FormWindowState.Minimized Then Exit Sub
@@ -17,7 +17,7 @@ Public Class frmMain
 
     End Sub
 
-    Private Sub frmExcel_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub frmMain_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ' Location and height go into appSettings before Confing_Close runs, and Load reads them
         ' back.
         appSettings.Location = Me.Location
@@ -30,7 +30,7 @@ Public Class frmMain
         End
     End Sub
 
-    Private Sub frmExcel_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' This runs before anything below reads appSettings, DenPath or xlsPath.
         Confing_Open()
         Main()
@@ -293,11 +293,10 @@ Public Class frmMain
         With ListView1
             .Items.Clear()
             For Each FileGet As String In Directory.GetFiles(mDen, mFIL)
-                Dim cD As String = FileGet
                 If ComboBox1.SelectedIndex > 0 Then
                     ' mYY is reused for the file name here, so inside the loop it no longer holds
                     ' the year.
-                    mYY = Path.GetFileName(cD)
+                    mYY = Path.GetFileName(FileGet)
                     If cLeft(mYY, 6) = mMD Then
                         ' InStr is 1-based, so subtracting 1 gives the length of the text before
                         ' "RA.txt". The item shown is the file name without that suffix.
@@ -305,7 +304,7 @@ Public Class frmMain
                         .Items.Add(mYY)
                     End If
                 Else
-                    mYY = Path.GetFileName(cD)
+                    mYY = Path.GetFileName(FileGet)
                     mYY = cLeft(mYY, InStr(mYY, "RA.txt") - 1)
                     .Items.Add(mYY)
                 End If
@@ -419,8 +418,7 @@ Public Class frmMain
         ' This only checks that at least one *KS.txt exists; the user picks the file in the
         ' dialog.
         For Each FileGet As String In Directory.GetFiles(mDen, "*KS.txt")
-            Dim cD As String = FileGet
-            mFIL = Path.GetFileName(cD) : Exit For
+            mFIL = Path.GetFileName(FileGet) : Exit For
         Next
 
         If mFIL = "" Then Exit Sub
@@ -441,8 +439,7 @@ Public Class frmMain
         ' This only checks that at least one *CH.txt exists; the user picks the file in the
         ' dialog.
         For Each FileGet As String In Directory.GetFiles(mDen, "*CH.txt")
-            Dim cD As String = FileGet
-            mFIL = Path.GetFileName(cD) : Exit For
+            mFIL = Path.GetFileName(FileGet) : Exit For
         Next
 
         If mFIL = "" Then Exit Sub
