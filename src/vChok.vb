@@ -83,16 +83,13 @@ Public Class vChok
         Return MidB(JraText, 4, 8)
     End Function
     Public Function Year() As String
-        Dim strReturn As String = ""
-        Return strReturn
+        Return ""
     End Function
     Public Function Month() As String
-        Dim strReturn As String = ""
-        Return strReturn
+        Return ""
     End Function
     Public Function Day() As String
-        Dim strReturn As String = ""
-        Return strReturn
+        Return ""
     End Function
 
     Public Function ChokCode() As String    '調教師コード "5"

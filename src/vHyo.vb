@@ -148,9 +148,7 @@ Public Class vHyo
     End Function
 
     Public Function LuckeyNumber() As String
-        Dim str1 As String = ""
-
-        LuckeyNumber = str1
+        LuckeyNumber = ""
 
     End Function
 
@@ -173,10 +171,8 @@ Public Class vHyo
     End Function
 
     Public Function DataKubunKakutei() As Boolean
-        Dim strKubun As String
         DataKubunKakutei = False
-        strKubun = DataKubun()
-        Select Case strKubun
+        Select Case DataKubun()
             ' True only for "7", "A" and "B".
             Case "7"
                 DataKubunKakutei = True
@@ -188,10 +184,8 @@ Public Class vHyo
     End Function
 
     Public Function DataKubunSei() As Boolean
-        Dim strKubun As String
         DataKubunSei = False
-        strKubun = DataKubun()
-        Select Case strKubun
+        Select Case DataKubun()
             ' Select Case does not fall through, so cases with no body return False. Only "5", "6"
             ' and "7" give True.
             Case "1"
@@ -216,10 +210,8 @@ Public Class vHyo
     End Function
 
     Public Function DataKubunFlag() As Boolean
-        Dim strKubun As String
         DataKubunFlag = False
-        strKubun = DataKubun()
-        Select Case strKubun
+        Select Case DataKubun()
             ' Only "2" through "7" give True, since empty cases do not fall through.
             Case "1"
 

@@ -77,8 +77,7 @@ Public Class vHyo3
     End Function
 
     Public Function FileExists() As Boolean
-        Dim TempFileExists As Boolean = JraFile
-        Return TempFileExists
+        Return JraFile
     End Function
 
     Public Sub Excel_ListView(ByVal Yomi As String)
@@ -135,10 +134,7 @@ Public Class vHyo3
 
     Public Function JvDate() As String
 
-        Dim strDate As String
-        strDate = Year() & "/" & Month() & "/" & Day()
-
-        Return strDate
+        Return Year() & "/" & Month() & "/" & Day()
 
     End Function
 

@@ -72,8 +72,7 @@ Public Class vKisi
     End Function
 
     Public Function FileExists() As Boolean
-        Dim TempFileExists As Boolean = JraFile
-        Return TempFileExists
+        Return JraFile
     End Function
 
     Public Function Week() As String
@@ -199,8 +198,7 @@ Public Class vKisi
 
     Public Function Sikaku() As String
         '免許区分(資格）
-        strReturn = MidB(JraText, 229, 1)
-        Select Case strReturn
+        Select Case MidB(JraText, 229, 1)
             Case    "0" : Sikaku = "地外"
             Case    "1" : Sikaku = "平障"
             Case    "2" : Sikaku = "平地"

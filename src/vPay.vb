@@ -130,9 +130,7 @@ Public Class vPay
 
 
     Public Function FileExists() As Boolean
-        Dim result As Boolean
-        result = JraFile
-        Return result
+        Return JraFile
     End Function
 
 
@@ -343,10 +341,7 @@ Public Class vPay
     End Function
 
     Public Function BabaNo() As String
-        Dim str As String
-
-        str = JyoCD()
-        Return str
+        Return JyoCD()
     End Function
 
     Public Function Kaiji() As String
@@ -377,32 +372,21 @@ Public Class vPay
     End Function
 
     Public Function Tosu() As String
-        Dim str As String
-
-        str = MidB(JraText, 28, 2)
-        Return str
+        Return MidB(JraText, 28, 2)
 
     End Function
 
 
     Public Function SyussoTosu() As String
-        Dim str As String
-
-        str = MidB(JraText, 30, 2)
-
-        Return str
+        Return MidB(JraText, 30, 2)
     End Function
 
 
     Public Function FuseirituTan() As String
         '  不成立フラグ
-        Dim str As String
-
         ' The void flags sit at 32–36 and 38–40, and the special-payout flags at 41–45 and 47–49;
         ' positions 37 and 46 are read by no member.
-        str = MidB(JraText, 32, 1)
-
-        Return str
+        Return MidB(JraText, 32, 1)
 
     End Function
 
@@ -410,144 +394,97 @@ Public Class vPay
     Public Function FuseirituFuk() As String
         '  不成立フラグ
 
-        Dim str As String
-
-        str = MidB(JraText, 33, 1)
-        Return str
+        Return MidB(JraText, 33, 1)
     End Function
 
 
     Public Function FuseirituWak() As String
         '  不成立フラグ
-        Dim str As String
-
-        str = MidB(JraText, 34, 1)
-        Return str
+        Return MidB(JraText, 34, 1)
     End Function
 
 
     Public Function FuseirituUma() As String
         '  不成立フラグ
 
-        Dim str As String
-
-        str = MidB(JraText, 35, 1)
-        Return str
+        Return MidB(JraText, 35, 1)
     End Function
 
 
     Public Function FuseirituWide() As String
         '  不成立フラグ
-        Dim str As String
-
-        str = MidB(JraText, 36, 1)
-        Return str
+        Return MidB(JraText, 36, 1)
     End Function
 
 
     Public Function FuseirituTan2() As String
         '  不成立フラグ
-        Dim str As String
-
-        str = MidB(JraText, 38, 1)
-        Return str
+        Return MidB(JraText, 38, 1)
     End Function
 
     Public Function FuseirituFuk3() As String
         '  不成立フラグ
-        Dim str As String
-
-        str = MidB(JraText, 39, 1)
-        Return str
+        Return MidB(JraText, 39, 1)
     End Function
 
 
     Public Function FuseirituTan3() As String
         '  不成立フラグ
 
-        Dim str As String
-
-        str = MidB(JraText, 40, 1)
-        Return str
+        Return MidB(JraText, 40, 1)
     End Function
 
     Public Function TokubaraiTan() As String
         '   特払いフラグ
-        Dim str As String
-
-        str = MidB(JraText, 41, 1)
-        Return str
+        Return MidB(JraText, 41, 1)
     End Function
 
     Public Function TokubaraiFuk() As String
         '   特払いフラグ
-        Dim str As String
-
-        str = MidB(JraText, 42, 1)
-        Return str
+        Return MidB(JraText, 42, 1)
     End Function
 
     Public Function TokubaraiWak() As String
         '   特払いフラグ
-        Dim str As String
-
-        str = MidB(JraText, 43, 1)
-        Return str
+        Return MidB(JraText, 43, 1)
     End Function
 
     Public Function TokubaraiUma() As String
         '   特払いフラグ
-        Dim str As String
-
-        str = MidB(JraText, 44, 1)
-        Return str
+        Return MidB(JraText, 44, 1)
     End Function
 
 
     Public Function TokubaraiWide() As String
         '   特払いフラグ
-        Dim str As String
-
-        str = MidB(JraText, 45, 1)
-        Return str
+        Return MidB(JraText, 45, 1)
     End Function
 
 
     Public Function TokubaraiTan2() As String
         '   特払いフラグ
-        Dim str As String
-
-        str = MidB(JraText, 47, 1)
-        Return str
+        Return MidB(JraText, 47, 1)
     End Function
 
     Public Function TokubaraiFuk3() As String
         '   特払いフラグ
-        Dim str As String
-
-        str = MidB(JraText, 48, 1)
-        Return str
+        Return MidB(JraText, 48, 1)
     End Function
 
 
     Public Function TokubaraiTan3() As String
         '   特払いフラグ
-        Dim str As String
-
-        str = MidB(JraText, 49, 1)
-        Return str
+        Return MidB(JraText, 49, 1)
     End Function
 
     Public Function Henkan(ByVal Index9 As Integer) As String
         '   返還フラグ
         Dim str As String
-        Dim str2 As String
 
         ' Nine one-character flags at 50–58. Index9 is 1-based, and it picks a flag within the
         ' field, not within the record.
         str = MidB(JraText, 50, 9)
-        str2 = MidB(str, Index9, 1)
-        Return str2
+        Return MidB(str, Index9, 1)
     End Function
 
 
@@ -555,38 +492,30 @@ Public Class vPay
 
         '   返還フラグ
         Dim str As String
-        Dim str2 As String
 
         ' Twenty-eight one-character flags at 59–86, picked 1-based by Index28.
         str = MidB(JraText, 59, 28)
-        str2 = MidB(str, Index28, 1)
-        Return str2
+        Return MidB(str, Index28, 1)
 
     End Function
 
     Public Function HenkanWak(ByVal Index8 As Integer) As String
 
         Dim str As String
-        Dim str2 As String
 
         '文字列取得
         str = MidB(JraText, 87, 8)
-        str2 = MidB(str, Index8, 1)
-
-        Return str2
+        Return MidB(str, Index8, 1)
 
     End Function
 
 
     Public Function HenkanDoWak(ByVal Index8 As Integer) As String
         Dim str As String
-        Dim str2 As String
 
         '文字列取得
         str = MidB(JraText, 95, 8)
-        str2 = MidB(str, Index8, 1)
-
-        Return str2
+        Return MidB(str, Index8, 1)
 
     End Function
 

@@ -52,9 +52,7 @@ Public Class vSch
     End Function
 
     Public Function FileExists() As Boolean
-        Dim sPath As Boolean
-        sPath = JraFile
-        Return sPath
+        Return JraFile
     End Function
 
     ''' <summary>
@@ -75,9 +73,7 @@ Public Class vSch
     End Function
 
     Public Function JvDate() As String          'yyyy/MM/dd
-        Dim sDate As String
-        sDate = Year() & "/" & Month() & "/" & Day()
-        Return sDate
+        Return Year() & "/" & Month() & "/" & Day()
     End Function
 
     Public Function Date8() As String                  'yyyyMMdd
@@ -100,9 +96,7 @@ Public Class vSch
     End Function
 
     Public Function MakeDate() As String
-        Dim s As String
-        s = Mid(JraText, 4, 4) & "/" & Mid(JraText, 8, 2) & "/" & MidB(JraText, 10, 2)
-        Return s          '作成データー
+        Return Mid(JraText, 4, 4) & "/" & Mid(JraText, 8, 2) & "/" & MidB(JraText, 10, 2)          '作成データー
     End Function
 
     Public Function Year() As String
@@ -134,9 +128,7 @@ Public Class vSch
     End Function
 
     Public Function Youbi() As String
-        Dim s As String
-        s = Conv_Week(Mid(JraText, 26, 1))  '曜日
-        Return s
+        Return Conv_Week(Mid(JraText, 26, 1))  '曜日
     End Function
 
     ''' <summary>
@@ -176,31 +168,23 @@ Public Class vSch
     End Function
 
     Public Function Grade(ByVal Index3 As Integer) As String          'グレートコード
-        Dim s As String
         strReturn = MidB(JraText, 27, 354)          '編集データー
-        s = Conv_Grade(MidB(strReturn, Index3 * 118 - 12, 1))
-        Return s
+        Return Conv_Grade(MidB(strReturn, Index3 * 118 - 12, 1))
     End Function
 
     Public Function Sara(ByVal Index3 As Integer) As String          'レース別条件
-        Dim s As String
         strReturn = MidB(JraText, 27, 354)          '編集データー
-        s = Conv_Sara(MidB(strReturn, Index3 * 118 - 11, 2))
-        Return s
+        Return Conv_Sara(MidB(strReturn, Index3 * 118 - 11, 2))
     End Function
 
     Public Function Kigo(ByVal Index3 As Integer) As String          '記号
-        Dim s As String
         strReturn = MidB(JraText, 27, 354)          '編集データー
-        s = Conv_Kigo(MidB(strReturn, Index3 * 118 - 9, 3))
-        Return s
+        Return Conv_Kigo(MidB(strReturn, Index3 * 118 - 9, 3))
     End Function
 
     Public Function Juryo(ByVal Index3 As Integer) As String          '重量種別
-        Dim s As String
         strReturn = MidB(JraText, 27, 354)          '編集データー
-        s = Conv_Juryo(MidB(strReturn, Index3 * 118 - 6, 1))
-        Return s
+        Return Conv_Juryo(MidB(strReturn, Index3 * 118 - 6, 1))
     End Function
 
     Public Function Kyori(ByVal Index3 As Integer) As String          '距離

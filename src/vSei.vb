@@ -591,9 +591,7 @@ Public Class vSei
     End Function
 
     Public Function DataMining() As String
-        Dim Dar As String
-        Dar = MidB(JraText, 537, 1)
-        Select Case Dar
+        Select Case MidB(JraText, 537, 1)
             Case "1" : Return "前日"
             Case "2" : Return "当日"
             Case "3" : Return "直前"

@@ -325,9 +325,7 @@ Public Class vUma
         Kyakusitu = Mid(ts, Index4 * 3 - 2, 3)
     End Function
     Function RaceCount() As String
-        Dim strCount As String = ""
-
-        Return strCount
+        Return ""
     End Function
     Function KyakusituText() As String
         Dim ts As String
