@@ -215,7 +215,7 @@ Public Class vDen
                 .Items.Add(Baba)
                 .Items(rowsCount).SubItems.Add(RaceNo)
                 .Items(rowsCount).SubItems.Add(ClassRA)
-                .Items(rowsCount).SubItems.Add(Ryakusyo6.ToString)
+                .Items(rowsCount).SubItems.Add(Ryakusyo6)
                 .Items(rowsCount).SubItems.Add(Tosu)
                 .Items(rowsCount).SubItems.Add(TrackRyaku() & Kyori)
                 .Items(rowsCount).SubItems.Add(StartTime())
@@ -277,7 +277,7 @@ Public Class vDen
     ''' If the date does not parse, jyoho keeps its default, and the result is the day name of
     ''' DateTime.MinValue in the current culture.
     ''' </summary>
-    Public Function Week() As [String]
+    Public Function Week() As String
 
         Dim jyoho As DateTime
         If DateTime.TryParse(JvDate(), jyoho) Then

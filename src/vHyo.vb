@@ -35,7 +35,7 @@ Public Class vHyo
             ' Encoding.Default is the system ANSI code page, and the fixed positions below count
             ' decoded characters.
             Dim sR As New StreamReader(Yomi, System.Text.Encoding.Default)
-            Dim line As String = "" & vbCrLf
+            Dim line As String
             Do While sR.Peek() <> -1
                 line = sR.ReadLine()
                 If line.Trim <> "" Then

@@ -277,7 +277,7 @@ Public Class vSei
     End Function
 
     Public Function Chok() As String
-        Chok = Trim(MidB(JraText, 91, 8)).Trim
+        Chok = MidB(JraText, 91, 8).Trim
     End Function
 
     Public Function BanusiCode() As String

@@ -87,7 +87,7 @@ Public Class vTOK
                     .Items.Add(Baba)
                     .Items(Ix).SubItems.Add(RaceNo)
                     .Items(Ix).SubItems.Add(ClassRA)
-                    .Items(Ix).SubItems.Add(Ryakusyo6.ToString)
+                    .Items(Ix).SubItems.Add(Ryakusyo6)
                     .Items(Ix).SubItems.Add(Tosu)
                     .Items(Ix).SubItems.Add(TrackRyaku() & Kyori)
                     .Items(Ix).SubItems.Add(Juryo)

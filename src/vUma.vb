@@ -85,7 +85,7 @@ Public Class vUma
         Dim Tmp As Integer
         ' Relies on the fixed 4, 2 and 2 widths: with a one-character month, Left and Right both
         ' read the same character, so it would be counted twice.
-        Dim hyousuu As Integer = intVal(Microsoft.VisualBasic.Strings.Left(Nendo, 1)) + intVal(Microsoft.VisualBasic.Strings.Mid(Nendo, 2, 1)) + intVal(Microsoft.VisualBasic.Strings.Mid(Nendo, 3, 1)) + intVal(Microsoft.VisualBasic.Strings.Right(Nendo, 1)) + intVal(Microsoft.VisualBasic.Strings.Left(Tuki, 1)) + intVal(Microsoft.VisualBasic.Strings.Right(Tuki, 1)) + intVal(Microsoft.VisualBasic.Strings.Left(Nichi, 1)) + intVal(Microsoft.VisualBasic.Strings.Right(Nichi, 1))
+        Dim hyousuu As Integer = intVal(Left(Nendo, 1)) + intVal(Mid(Nendo, 2, 1)) + intVal(Mid(Nendo, 3, 1)) + intVal(Right(Nendo, 1)) + intVal(Left(Tuki, 1)) + intVal(Right(Tuki, 1)) + intVal(Left(Nichi, 1)) + intVal(Right(Nichi, 1))
         Do
             Select Case hyousuu
                 Case 0
