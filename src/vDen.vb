@@ -1080,7 +1080,7 @@ Public Class vDen
 
         Const n As Integer = 8
 
-        If t <= 8 Then
+        If t <= n Then
 
             Wakjun = No1
 

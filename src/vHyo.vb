@@ -557,21 +557,20 @@ Public Class vHyo
     Public Function Wakjun(ByVal No1 As Integer) As Integer
         Dim a As Integer
         Dim n As Integer
-        Dim t As Integer = 8
-        ' Me.t is the runner count taken from Tosu in Jv_READ or Excel_ListView, and the local t is
-        ' the fixed bracket count 8. With up to 8 runners, the bracket number equals the horse
-        ' number.
-        If Me.t <= t Then
+        Dim WakSu As Integer = 8
+        ' t is the runner count taken from Tosu in Jv_READ or Excel_ListView, and WakSu is the
+        ' fixed bracket count 8. With up to 8 runners, the bracket number equals the horse number.
+        If t <= WakSu Then
             Wakjun = No1
         Else
             ' With more than 8 runners, the first 8 - (t Mod 8) brackets hold a horses each and
             ' the rest hold a + 1. Example t=10: a=1, horses 1 to 6 go to brackets 1 to 6, horses
             ' 7 and 8 to bracket 7, and horses 9 and 10 to bracket 8.
-            a = Int(Me.t / t)
-            If No1 <= (t - (Me.t Mod t)) * a Then
+            a = Int(t / WakSu)
+            If No1 <= (WakSu - (t Mod WakSu)) * a Then
                 Wakjun = Int((No1 - 1) / a) + 1
             Else
-                Wakjun = t - Int((Me.t - No1) / (a + 1))
+                Wakjun = WakSu - Int((t - No1) / (a + 1))
             End If
         End If
     End Function
