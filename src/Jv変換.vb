@@ -434,10 +434,10 @@ Module Jv変換
                 Case 0
                     TmpName = ""
                 Case Is < 100
-                    ' Format adds the Japanese suffix as literal text, and StrConv with 8 (wide)
+                    ' Format adds the Japanese suffix as literal text, and StrConv with VbStrConv.Wide
                     ' turns the digits full width to match "１億円以下". For example, "05" gives 500,
                     ' then "５００万円以下".
-                    TmpName = StrConv(Format(Num * 100, "#万円以下"), 8)
+                    TmpName = StrConv(Format(Num * 100, "#万円以下"), VbStrConv.Wide)
                 Case 100
                     TmpName = "１億円以下"
                 Case 701
