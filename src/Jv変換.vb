@@ -1271,15 +1271,13 @@ Module Jv変換
     ''' the tenths. Zero, blank and marker fields are told apart by their first character only.
     ''' </summary>
     Public Function Conv_Odds(ByVal Odds As String) As String
-        Dim Index As String
         Dim TmpName As String
         Conv_Odds = ""
         TmpName = ""
         ' Val stops at the first character that cannot start a number, so blank, all-zero,
         ' all-dash and all-asterisk fields all read as 0 and land here.
         If Val(Odds) = 0 Then
-            Index = Left(Odds, 1)
-            Select Case Index
+            Select Case Left(Odds, 1)
                 Case " "
                     TmpName = ""
                 Case "0"
