@@ -98,21 +98,21 @@ Public Class JvLinkTK
                 Sr.Close()
 
             End If
-            Dim Jv As New vTOK
-            Jv.Jv_Open(オープン.DenPath & "TCOV\TK.txt")
+            Dim Tok As New vTOK
+            Tok.Jv_Open(オープン.DenPath & "TCOV\TK.txt")
             ' The writers are opened once, so rows for every card land in the same three files and
             ' replace what a previous run wrote.
-            If Jv.FileExists Then
+            If Tok.FileExists Then
                 Dim SW_RA, SW_SE, SW_UM As IO.StreamWriter
                 SW_RA = New IO.StreamWriter(オープン.DenPath & "TCOV\RA.jra", False, System.Text.Encoding.Default)
                 SW_SE = New IO.StreamWriter(オープン.DenPath & "TCOV\SE.jra", False, System.Text.Encoding.Default)
                 SW_UM = New IO.StreamWriter(オープン.DenPath & "TCOV\UM.jra", False, System.Text.Encoding.Default)
 
-                For ii As Integer = 1 To Jv.Count
+                For ii As Integer = 1 To Tok.Count
 
                     受渡.DoEvents()
                     If StopJvFile = True Then Exit For
-                    frmMain.ToolStripStatusLabel3.Text = "SE  " & ii.ToString("### / ") & Jv.Count.ToString("### ") & Jv.Hondai
+                    frmMain.ToolStripStatusLabel3.Text = "SE  " & ii.ToString("### / ") & Tok.Count.ToString("### ") & Tok.Hondai
                     Dim SwNB, SwNA As Integer
                     ' Scan positions are reset for each card, so matching starts again from row 1
                     ' for its first horse.
@@ -124,16 +124,15 @@ Public Class JvLinkTK
                     SECntEndFlag = 0
                     Dim BackKetto As String = ""
                     Dim BackDate As String = ""
-                    Jv.Jv_READ(ii)
+                    Tok.Jv_READ(ii)
                     ' Horses 1 to Tosu of the current card are matched. A Tosu that 受渡.intVal
                     ' turns into 0 or less skips the card.
-                    Dim CntTemp As Integer = 受渡.intVal(Jv.Tosu)
-                    For I = 1 To CntTemp
+                    For I = 1 To 受渡.intVal(Tok.Tosu)
                         If StopJvFile Then Exit For
                         ' A horse key larger than the previous one resumes the SE scan at
                         ' CntEndFlag and the UM scan at SECntEndFlag. An equal or smaller key
                         ' restarts both at row 1. Keys are compared as strings in ascending order.
-                        If BackKetto = "" Or Jv.UmaKetto(I) <= BackKetto Then
+                        If BackKetto = "" Or Tok.UmaKetto(I) <= BackKetto Then
                             SECntStartFlag = 1
                             UmaCntEndFlag = 1
                         Else
@@ -143,7 +142,7 @@ Public Class JvLinkTK
                             UmaCntEndFlag = SECntEndFlag
                         End If
 
-                        BackKetto = Jv.UmaKetto(I)
+                        BackKetto = Tok.UmaKetto(I)
                         受渡.DoEvents()
                         For j As Integer = SECntStartFlag To UBound(SE)
                             If BackKetto < SE(j).KettoNo Then
@@ -204,8 +203,8 @@ Public Class JvLinkTK
                 SW_UM.Close()
             End If
             ' Jv_Close runs whether or not TK.txt was found.
-            Jv.Jv_Close()
-            Jv = Nothing
+            Tok.Jv_Close()
+            Tok = Nothing
         End If
 
 
