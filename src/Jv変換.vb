@@ -434,10 +434,10 @@ Module Jv変換
                 Case 0
                     TmpName = ""
                 Case Is < 100
-                    ' Format adds the Japanese suffix as literal text, and StrConv with 8 (wide)
+                    ' Format adds the Japanese suffix as literal text, and StrConv with VbStrConv.Wide
                     ' turns the digits full width to match "１億円以下". For example, "05" gives 500,
                     ' then "５００万円以下".
-                    TmpName = StrConv(Format(Num * 100, "#万円以下"), 8)
+                    TmpName = StrConv(Format(Num * 100, "#万円以下"), VbStrConv.Wide)
                 Case 100
                     TmpName = "１億円以下"
                 Case 701
@@ -1271,15 +1271,13 @@ Module Jv変換
     ''' the tenths. Zero, blank and marker fields are told apart by their first character only.
     ''' </summary>
     Public Function Conv_Odds(ByVal Odds As String) As String
-        Dim Index As String
         Dim TmpName As String
         Conv_Odds = ""
         TmpName = ""
         ' Val stops at the first character that cannot start a number, so blank, all-zero,
         ' all-dash and all-asterisk fields all read as 0 and land here.
         If Val(Odds) = 0 Then
-            Index = Left(Odds, 1)
-            Select Case Index
+            Select Case Left(Odds, 1)
                 Case " "
                     TmpName = ""
                 Case "0"
