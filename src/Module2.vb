@@ -15,8 +15,6 @@ Module シートエクセル
     WithEvents Hlp As Process
 
     Private Sub Process1_Exited(ByVal sender As Object, ByVal e As System.EventArgs) Handles Hlp.Exited
-        Dim RetBool As Boolean = False
-
         End
         Hlp = New Process
         AddHandler Hlp.Exited, AddressOf Process1_Exited
@@ -25,10 +23,7 @@ Module シートエクセル
         Hlp.StartInfo.FileName = AppPath() & "JvPadock.chm"
         Hlp.Start()
 
-        RetBool = True
-        If RetBool = True Then
-            Hlp.CloseMainWindow()
-        End If
+        Hlp.CloseMainWindow()
     End Sub
 
     ''' <summary>

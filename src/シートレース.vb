@@ -59,7 +59,7 @@ Module シートレース
             If .Count = 0 Then Exit Sub
             For i = 0 To .Count - 1
                 If .Item(i).Checked = True Then
-                    TotalWak = TotalWak + intVal(CStr(.Item(i).SubItems.Item(4).Text))
+                    TotalWak = TotalWak + intVal(.Item(i).SubItems.Item(4).Text)
                 End If
             Next
             ' A zero sum means no ticked row has anything to process, so no file is opened.
@@ -98,7 +98,7 @@ Module シートレース
             tlstProgress.Value = 0
             ' The maximum is the last row's column 9, the same record-number scale the bar is set
             ' to for each race.
-            tlstProgress.Maximum = intVal(CStr(.Item(WakChk).SubItems.Item(9).Text))
+            tlstProgress.Maximum = intVal(.Item(WakChk).SubItems.Item(9).Text)
 
             ' The upper bound is fixed when the loop starts, so reusing WakChk below for the first
             ' SE record number does not change how many rows are visited. Every row from 0 to the
@@ -133,9 +133,9 @@ Module シートレース
                     If System.Diagnostics.Process.GetProcessesByName("Excel").Length > 0 Then
                         ' Columns 8 and 9 of the row give the first and last SE record numbers for
                         ' this race, and Sheet_SE_INFO reads exactly that range.
-                        WakChk = intVal(CStr(.Item(i).SubItems.Item(8).Text))
+                        WakChk = intVal(.Item(i).SubItems.Item(8).Text)
                         '進捗状況処理
-                        TenkaiRace = intVal(CStr(.Item(i).SubItems.Item(9).Text))
+                        TenkaiRace = intVal(.Item(i).SubItems.Item(9).Text)
                         frmMain.Text = .Item(i).Text & " " & .Item(i).SubItems.Item(1).Text & " " & Trim(.Item(i).SubItems.Item(3).Text & " " & .Item(i).SubItems.Item(2).Text)
 
                         ''-----------------------------------------------------------------------------------------------------
@@ -148,7 +148,7 @@ Module シートレース
                         '頭数取得
                         TotalWak = intVal(Den.Tosu)
                         ' Column 1 holds the race number, which selects the sheet.
-                        xlSheetName = intVal(CStr(.Item(i).SubItems.Item(1).Text))
+                        xlSheetName = intVal(.Item(i).SubItems.Item(1).Text)
 
                         ''-----------------------------------------------------------------------------------------------------
                         'レース表
@@ -162,7 +162,7 @@ Module シートレース
                     ' Processed rows are unticked so that running again skips them.
                     .Item(i).Checked = False
                 End If
-                ProgressBar(intVal(CStr(.Item(i).SubItems.Item(9).Text)))
+                ProgressBar(intVal(.Item(i).SubItems.Item(9).Text))
             Next
             For i = 1 To xlFileName.Length - 1
                 TargetRace = xlFileName(i)
@@ -426,7 +426,7 @@ Module シートレース
             wksheet.Cells.Item(6, ColumnCount + 266).Value = "ダ中" & HedderName.GetValue(ColumnCount)
             wksheet.Cells.Item(6, ColumnCount + 270).Value = "ダ長" & HedderName.GetValue(ColumnCount)
             ' This picks the ColumnCount-th character, one running style per column.
-            wksheet.Cells.Item(6, ColumnCount + 274).Value = Mid("逃先差追", ColumnCount * 1, 1)
+            wksheet.Cells.Item(6, ColumnCount + 274).Value = Mid("逃先差追", ColumnCount, 1)
         Next
         wksheet.Cells.Item(6, 279).Value = "総賞金"
         wksheet.Cells.Item(6, 280).Value = "本賞金"
@@ -743,14 +743,14 @@ Module シートレース
                             ' / age; 3000 over 10 runs at age 5 gives 60. Double division does not
                             ' throw: zero runs or zero age gives Infinity, or NaN when the prize
                             ' is also 0.
-                            xlSeiseki(Wak, 2) = CDbl(intVal(Uma.RuikeiSyutokuSyogai)) / CDbl(Uma.Total_ALL - Uma.Total_Heichi) / Val(Sei.Age)
+                            xlSeiseki(Wak, 2) = intVal(Uma.RuikeiSyutokuSyogai) / (Uma.Total_ALL - Uma.Total_Heichi) / Val(Sei.Age)
                             xlSeiseki(Wak, 1) = Wak
                         Else
                             .Cells.Item(Wak + 6, 279).Value = Uma.RuikeiHonsyoHeiti
                             .Cells.Item(Wak + 6, 280).Value = Uma.RuikeiSyutokuHeichi
                             ' The flat version of the same figure: prize / (all runs - jump runs)
                             ' / age.
-                            xlSeiseki(Wak, 2) = CDbl(intVal(Uma.RuikeiSyutokuHeichi)) / CDbl(Uma.Total_ALL - Uma.Total_Jump) / Val(Sei.Age)
+                            xlSeiseki(Wak, 2) = intVal(Uma.RuikeiSyutokuHeichi) / (Uma.Total_ALL - Uma.Total_Jump) / Val(Sei.Age)
                             xlSeiseki(Wak, 1) = Wak
                         End If
                         .Cells.Item(Wak + 6, 281).Value = Uma.BirthDay

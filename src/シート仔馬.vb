@@ -88,13 +88,12 @@ Module シート仔馬
                         xlApp.Application.Calculation = Microsoft.Office.Interop.Excel.XlCalculation.xlCalculationManual
                     End If
                     ' A race is filled only while an Excel process is running.
-                    Dim Obj() As System.Diagnostics.Process = System.Diagnostics.Process.GetProcessesByName("Excel")
-                    If Obj.Length > 0 Then
+                    If System.Diagnostics.Process.GetProcessesByName("Excel").Length > 0 Then
                         Finish = intVal(.Items(SS).SubItems(17 - 8).Text)
                         Start = intVal(.Items(SS).SubItems(16 - 8).Text)
                         frmMain.Text = .Items(SS).Text & " " & .Items(SS).SubItems(9 - 8).Text & " " & Trim(.Items(SS).SubItems(11 - 8).Text & " " & .Items(SS).SubItems(10 - 8).Text)
                         ' List item SS corresponds to race record SS + 1.
-                        Den.Jv_READ((SS + 1))
+                        Den.Jv_READ(SS + 1)
                         Rec.Jv_READ(Den.RecKEY)
                         Ichi = intVal(Den.Tosu)
                         RaceBango = intVal(.Items(SS).SubItems(9 - 8).Text)

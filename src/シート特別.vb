@@ -493,7 +493,7 @@ Module シート特別
                 .Cells(6, bababa + 266).value = "ダ中" & RaceTitle(bababa)
                 .Cells(6, bababa + 270).value = "ダ長" & RaceTitle(bababa)
                 ' This takes the bababa-th character, one style per column from 275 to 278.
-                .Cells(6, bababa + 274).value = Mid("逃先差追", bababa * 1, 1)
+                .Cells(6, bababa + 274).value = Mid("逃先差追", bababa, 1)
             Next bababa
             Bamei_Kai = "総賞金"
             .Cells(6, 279).value = "総賞金"

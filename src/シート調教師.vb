@@ -105,7 +105,7 @@ Module シート調教師
             .Rows("1:2").HorizontalAlignment = Excel.XlHAlign.xlHAlignCenter
             ' Column A and columns E to L are centred. B to D, the name and kana columns, keep the
             ' default alignment.
-            .Range("A:A" & "," & "E:L").HorizontalAlignment = Excel.XlHAlign.xlHAlignCenter
+            .Range("A:A,E:L").HorizontalAlignment = Excel.XlHAlign.xlHAlignCenter
 
             StatusBarText("平地　障害。。。")
             Columns = {"", "平地本年", "平地前年", "平地累計", "障害本年", "障害前年", "障害累計"}
