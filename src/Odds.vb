@@ -26,7 +26,7 @@ Module シートオッズ
         Dim SoutaiCount As Integer = 0
         Dim Y As Integer
         Dim KEY17 As String
-        Dim fileLXS As String
+        Dim fileXLS As String
         Dim fileDen As String
         With Excel案内.Items
             If .Count = 0 Then Exit Sub
@@ -37,7 +37,7 @@ Module シートオッズ
 
             ' As in 票数, the six files of the first row's date serve every ticked row.
             KEY17 = .Item(0).SubItems(7).Text
-            fileLXS = xlsPath & Left(KEY17, 4) & "\"
+            fileXLS = xlsPath & Left(KEY17, 4) & "\"
             fileDen = DenPath & "Den\" & Left(KEY17, 4) & "\" & KEY17
             Wak = New vWak : UmaFuk = New vUmaFuk : Wide = New vWide
             UmaTan = New vUmaTan : SanFuk = New vSanFuk : SanTan = New vSanTan
@@ -56,7 +56,7 @@ Module シートオッズ
                     ' Date, course and race number, e.g. 20161225中山11OD.xlsx.
                     KEY17 = .Item(Y).SubItems(7).Text & .Item(Y).Text & .Item(Y).SubItems(1).Text & "OD.xlsx"
                     StatusBarText("エクセル捕捉。。。")
-                    GetExcel(fileLXS, KEY17, 1)
+                    GetExcel(fileXLS, KEY17, 1)
                     If xlApp.Application.Version < 12 Then Exit For
                     xlApp.Application.ScreenUpdating = False
                     xlApp.Application.Calculation = XlCalculation.xlCalculationManual

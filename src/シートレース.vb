@@ -45,7 +45,7 @@ Module シートレース
 
         Dim xlFileName() As String = Nothing
 
-        Dim Abend As System.TimeSpan
+        Dim Elapsed As System.TimeSpan
         Dim dtBegin As Date
         Dim view As ListView = frmMain.ListView2
         Dim tlstProgress As ToolStripProgressBar = frmMain.ToolStripProgressBar1
@@ -193,9 +193,9 @@ Module シートレース
             '-------------------------------------------------------------------------------------------
         End With
         frmMain.Text = SoftText & SoftVersion
-        Abend = Now.Subtract(dtBegin)
+        Elapsed = Now.Subtract(dtBegin)
         ' TimeSpan custom formats need the colon escaped.
-        StatusBarText(Abend.ToString("hh\:mm\:ss"))
+        StatusBarText(Elapsed.ToString("hh\:mm\:ss"))
 
         GC.Collect()
     End Sub
@@ -504,7 +504,7 @@ Module シートレース
         Dim Sort As PrizeWinner.Sort
         Dim xlSeiseki(,) As Double
         Dim xlListData(,) As String
-        Dim DataMining() As Integer = New Integer(18) {}
+        Dim WakStart() As Integer = New Integer(18) {}
         Dim DM_WakNo As Integer = 0
 
         Tos = intVal(Den.Tosu)
@@ -534,12 +534,12 @@ Module シートレース
                     StatusBarText(Wak.ToString(" 00 /") & Tos.ToString(" 00 ") & Sei.Bamei)
 
                     ' A new frame starts whenever the frame number differs from the previous
-                    ' record's, so DataMining(n) holds the first horse number of the n-th frame.
+                    ' record's, so WakStart(n) holds the first horse number of the n-th frame.
                     ' This needs SE records in horse-number order. n starts at 0 as a VB local.
                     If DM_WakNo <> Val(Sei.Wak) Then
                         n = n + 1
                         DM_WakNo = intVal(Sei.Wak)
-                        DataMining(n) = Wak
+                        WakStart(n) = Wak
                     End If
 
                     '-----------------------------------------------------------------------------------------------------
@@ -797,8 +797,8 @@ Module シートレース
                 ' The border covers that many rows from the frame's first horse row, for at most
                 ' eight frames.
                 n = intVal(Mid(retLine, i, 1))
-                SelectCell = .Range(.Cells.Item(DataMining(i) + 6, 1), _
-                                    .Range("KC" & CStr(DataMining(i) + n + 5)))
+                SelectCell = .Range(.Cells.Item(WakStart(i) + 6, 1), _
+                                    .Range("KC" & CStr(WakStart(i) + n + 5)))
                 BorderIn(n)
                 BorderOut(n)
             Next

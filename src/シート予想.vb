@@ -139,7 +139,7 @@ Module シート予想
         Dim Tousu As Integer = intVal(Den.Tosu), Flag As Boolean
         Dim InfoTrack As String
         Dim Upper As String
-        Dim KyakusituNo() As Integer
+        Dim WakStart() As Integer
         Dim Win5Read(,) As Double
         Dim Win5Info(,) As String
         Dim PrizeN, PrizeK As Double
@@ -243,7 +243,7 @@ Module シート予想
             End If
 
             ''/// Sheet 出力 ///''
-            ReDim KyakusituNo(18)                                                       ' BoxArray
+            ReDim WakStart(18)                                                          ' BoxArray
             Ch = 0 : Win5Count = 1 : h = 0 : l = 0 : k = 0 : i = 0
             Erase Win5Read, Win5Info
             ' Rows are indexed by horse number, so a horse number above the runner count would run
@@ -265,7 +265,7 @@ Module シート予想
                         Ch = intVal(Sei.Wak)
                         ' Stores the first horse number of each frame. This assumes runners arrive
                         ' in frame order.
-                        KyakusituNo(k) = i
+                        WakStart(k) = i
                     End If
                     .Range("A" & i + 6).Interior.ColorIndex = Sheet_Color(intVal(Sei.Wak)) ' セル背景色
                     .Range("A" & i + 6).Font.ColorIndex = Sheet_Font(intVal(Sei.Wak))
@@ -327,7 +327,7 @@ Module シート予想
                 i = intVal(Mid(Upper, n, 1))
                 ' Frame n spans i rows from its first horse, so a frame starting at horse 3 with 2
                 ' horses covers rows 9 to 10. Only the first 8 frames are redrawn.
-                SelectCell = xlSheet.Range(.Cells(KyakusituNo(n) + 6, 1), .Range("R" & KyakusituNo(n) + i + 5))
+                SelectCell = xlSheet.Range(.Cells(WakStart(n) + 6, 1), .Range("R" & WakStart(n) + i + 5))
                 Call BorderIn(i)
                 Call BorderOut(i)
             Next n

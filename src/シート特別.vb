@@ -38,8 +38,8 @@ Module シート特別
         Dim i As Integer = 0
         Dim lvList As ListView = frmMain.ListView2
         Dim ReadCount As Integer = 0
-        Dim ChokCount As Integer = 0
-        Dim Minutes As Integer = 0
+        Dim Tosu As Integer = 0
+        Dim ListCount As Integer = 0
         Dim Time As System.DateTime = Now
         Dim TotalTime As TimeSpan
         Dim ProgBar As ToolStripProgressBar = frmMain.ToolStripProgressBar1
@@ -55,11 +55,11 @@ Module シート特別
         With lvList.Items
             If .Count = 0 Then Exit Sub
             For i = 0 To .Count - 1
-                ' Minutes first holds the total SubItems(4) of checked rows. Nothing runs if no
+                ' ListCount first holds the total SubItems(4) of checked rows. Nothing runs if no
                 ' row is checked or the checked rows total zero.
-                If (.Item(i).Checked = True) Then Minutes = Minutes + intVal(.Item(i).SubItems(4).Text)
+                If (.Item(i).Checked = True) Then ListCount = ListCount + intVal(.Item(i).SubItems(4).Text)
             Next
-            If Minutes = 0 Then Exit Sub
+            If ListCount = 0 Then Exit Sub
 
             OldChok = ""
             BookName = .Item(0).SubItems(7).Text
@@ -78,16 +78,16 @@ Module シート特別
             Sei.Jv_Open(DenPath & "SE" & ".jra")
             Uma.Jv_Open(DenPath & "UM" & ".jra")
             Rec.Jv_Open(DenPath & "RC" & ".txt")
-            ' Minutes is reused here as the last row index.
-            Minutes = .Count - 1
+            ' ListCount is reused here as the last row index.
+            ListCount = .Count - 1
             BookName = ""
             ProgBar.Value = 0
             ' SubItems(8) and (9) are running positions. The last row's SubItems(9) is the bar's
             ' end, and the bar jumps to each row's SubItems(9) whether or not the row is checked.
-            ProgBar.Maximum = intVal(.Item(Minutes).SubItems(9).Text)
+            ProgBar.Maximum = intVal(.Item(ListCount).SubItems(9).Text)
             OldBookCount = 0
             Erase oldBook
-            For i = 0 To Minutes
+            For i = 0 To ListCount
                 DoEvents()
                 If (.Item(i).Checked = True) Then
                     'レースを読み込んでエクセル捕捉
@@ -117,7 +117,7 @@ Module シート特別
                         ' order.
                         Tok.Jv_READ(i + 1)
                         Rec.Jv_READ(Tok.RecKEY)
-                        ChokCount = intVal(Den.Tosu)
+                        Tosu = intVal(Den.Tosu)
                         ' Column 1 of the row is used as the sheet index in the active workbook.
                         ReadCount = intVal(.Item(i).SubItems(1).Text)
                         'レースシートの作成
@@ -176,7 +176,7 @@ Module シート特別
         StatusBarText("特別レースシート。。。")
         Dim RaceTitle() As String
         Dim RowTitle() As String
-        Dim ChokCount As Integer = intVal(Tok.Tosu)
+        Dim Tosu As Integer = intVal(Tok.Tosu)
         Dim DATE_BABA_RACE As String 'ファイルの識別月日馬場レースＮＯ
         Dim Bamei_Kai As String 'ファイルの識別月日馬場レースＮＯ
 
@@ -439,9 +439,9 @@ Module シート特別
 
                     ' Fields 11–12 (着差, 上り) get one decimal place and are left out of the
                     ' centering below.
-                    .Range(.Cells(6, rct * 25 + 19), .Cells(6 + ChokCount, rct * 25 + 20)).NumberFormatLocal = "0.0"
-                    .Range(.Cells(6, rct * 25 + 9), .Cells(6 + ChokCount, rct * 25 + 18)).HorizontalAlignment = Excel.Constants.xlCenter
-                    .Range(.Cells(6, rct * 25 + 21), .Cells(6 + ChokCount, rct * 25 + 33)).HorizontalAlignment = Excel.Constants.xlCenter
+                    .Range(.Cells(6, rct * 25 + 19), .Cells(6 + Tosu, rct * 25 + 20)).NumberFormatLocal = "0.0"
+                    .Range(.Cells(6, rct * 25 + 9), .Cells(6 + Tosu, rct * 25 + 18)).HorizontalAlignment = Excel.Constants.xlCenter
+                    .Range(.Cells(6, rct * 25 + 21), .Cells(6 + Tosu, rct * 25 + 33)).HorizontalAlignment = Excel.Constants.xlCenter
 
                 Next
             End With
@@ -461,40 +461,40 @@ Module シート特別
             ' 167–274 hold twenty-seven groups of four (1st, 2nd, 3rd, out of top three), 275–278
             ' running styles, and 279–289 prize, birth and pedigree fields. These offsets must
             ' match the writes in Sheet_SE_INFO.
-            For bababa = 1 To 4
-                Bamei_Kai = StrConv(bababa.ToString, VbStrConv.Wide, 0) & "走前"
-                .Cells(6, bababa + 158).value = Bamei_Kai
-                .Cells(6, bababa + 162).value = Bamei_Kai
-                .Cells(6, bababa + 166).value = "Total" & RaceTitle(bababa)
-                .Cells(6, bababa + 170).value = "中央" & RaceTitle(bababa)
-                .Cells(6, bababa + 174).value = "芝直" & RaceTitle(bababa)
-                .Cells(6, bababa + 178).value = "芝右" & RaceTitle(bababa)
-                .Cells(6, bababa + 182).value = "芝左" & RaceTitle(bababa)
-                .Cells(6, bababa + 186).value = "ダ直" & RaceTitle(bababa)
-                .Cells(6, bababa + 190).value = "ダ右" & RaceTitle(bababa)
-                .Cells(6, bababa + 194).value = "ダ左" & RaceTitle(bababa)
-                .Cells(6, bababa + 198).value = "障害" & RaceTitle(bababa)
-                .Cells(6, bababa + 202).value = "芝良" & RaceTitle(bababa)
-                .Cells(6, bababa + 206).value = "芝稍" & RaceTitle(bababa)
-                .Cells(6, bababa + 210).value = "芝重" & RaceTitle(bababa)
-                .Cells(6, bababa + 214).value = "芝不" & RaceTitle(bababa)
-                .Cells(6, bababa + 218).value = "ダ良" & RaceTitle(bababa)
-                .Cells(6, bababa + 222).value = "ダ稍" & RaceTitle(bababa)
-                .Cells(6, bababa + 226).value = "ダ重" & RaceTitle(bababa)
-                .Cells(6, bababa + 230).value = "ダ不" & RaceTitle(bababa)
-                .Cells(6, bababa + 234).value = "障良" & RaceTitle(bababa)
-                .Cells(6, bababa + 238).value = "障稍" & RaceTitle(bababa)
-                .Cells(6, bababa + 242).value = "障重" & RaceTitle(bababa)
-                .Cells(6, bababa + 246).value = "障不" & RaceTitle(bababa)
-                .Cells(6, bababa + 250).value = "芝短" & RaceTitle(bababa)
-                .Cells(6, bababa + 254).value = "芝中" & RaceTitle(bababa)
-                .Cells(6, bababa + 258).value = "芝長" & RaceTitle(bababa)
-                .Cells(6, bababa + 262).value = "ダ短" & RaceTitle(bababa)
-                .Cells(6, bababa + 266).value = "ダ中" & RaceTitle(bababa)
-                .Cells(6, bababa + 270).value = "ダ長" & RaceTitle(bababa)
-                ' This takes the bababa-th character, one style per column from 275 to 278.
-                .Cells(6, bababa + 274).value = Mid("逃先差追", bababa, 1)
-            Next bababa
+            For n = 1 To 4
+                Bamei_Kai = StrConv(n.ToString, VbStrConv.Wide, 0) & "走前"
+                .Cells(6, n + 158).value = Bamei_Kai
+                .Cells(6, n + 162).value = Bamei_Kai
+                .Cells(6, n + 166).value = "Total" & RaceTitle(n)
+                .Cells(6, n + 170).value = "中央" & RaceTitle(n)
+                .Cells(6, n + 174).value = "芝直" & RaceTitle(n)
+                .Cells(6, n + 178).value = "芝右" & RaceTitle(n)
+                .Cells(6, n + 182).value = "芝左" & RaceTitle(n)
+                .Cells(6, n + 186).value = "ダ直" & RaceTitle(n)
+                .Cells(6, n + 190).value = "ダ右" & RaceTitle(n)
+                .Cells(6, n + 194).value = "ダ左" & RaceTitle(n)
+                .Cells(6, n + 198).value = "障害" & RaceTitle(n)
+                .Cells(6, n + 202).value = "芝良" & RaceTitle(n)
+                .Cells(6, n + 206).value = "芝稍" & RaceTitle(n)
+                .Cells(6, n + 210).value = "芝重" & RaceTitle(n)
+                .Cells(6, n + 214).value = "芝不" & RaceTitle(n)
+                .Cells(6, n + 218).value = "ダ良" & RaceTitle(n)
+                .Cells(6, n + 222).value = "ダ稍" & RaceTitle(n)
+                .Cells(6, n + 226).value = "ダ重" & RaceTitle(n)
+                .Cells(6, n + 230).value = "ダ不" & RaceTitle(n)
+                .Cells(6, n + 234).value = "障良" & RaceTitle(n)
+                .Cells(6, n + 238).value = "障稍" & RaceTitle(n)
+                .Cells(6, n + 242).value = "障重" & RaceTitle(n)
+                .Cells(6, n + 246).value = "障不" & RaceTitle(n)
+                .Cells(6, n + 250).value = "芝短" & RaceTitle(n)
+                .Cells(6, n + 254).value = "芝中" & RaceTitle(n)
+                .Cells(6, n + 258).value = "芝長" & RaceTitle(n)
+                .Cells(6, n + 262).value = "ダ短" & RaceTitle(n)
+                .Cells(6, n + 266).value = "ダ中" & RaceTitle(n)
+                .Cells(6, n + 270).value = "ダ長" & RaceTitle(n)
+                ' This takes the n-th character, one style per column from 275 to 278.
+                .Cells(6, n + 274).value = Mid("逃先差追", n, 1)
+            Next n
             Bamei_Kai = "総賞金"
             .Cells(6, 279).value = "総賞金"
             .Cells(6, 280).value = "本賞金"
@@ -509,15 +509,15 @@ Module シート特別
             .Cells(6, 288).value = "生産者"
             .Cells(6, 289).value = "産地"
 
-            For ahahaha = 1 To 28
-                ' ahahaha / 2 is a Double turned into text, and odd values give "x.5". Even groups
+            For GroupNo = 1 To 28
+                ' GroupNo / 2 is a Double turned into text, and odd values give "x.5". Even groups
                 ' get colour 34 and odd ones 36. Under a culture with a comma as decimal separator
-                ' no "." appears, so every group gets 34. Groups run from 167–170 (ahahaha 1) to
-                ' 275–278 (ahahaha 28).
-                If InStr(ahahaha / 2, ".") = 0 Then
-                    .Range(.Cells(6, (ahahaha * 4) + 163), .Cells(6, (ahahaha * 4) + 166)).Interior.colorIndex = 34
+                ' no "." appears, so every group gets 34. Groups run from 167–170 (GroupNo 1) to
+                ' 275–278 (GroupNo 28).
+                If InStr(GroupNo / 2, ".") = 0 Then
+                    .Range(.Cells(6, (GroupNo * 4) + 163), .Cells(6, (GroupNo * 4) + 166)).Interior.colorIndex = 34
                 Else
-                    .Range(.Cells(6, (ahahaha * 4) + 163), .Cells(6, (ahahaha * 4) + 166)).Interior.colorIndex = 36
+                    .Range(.Cells(6, (GroupNo * 4) + 163), .Cells(6, (GroupNo * 4) + 166)).Interior.colorIndex = 36
                 End If
             Next
 
@@ -533,10 +533,10 @@ Module シート特別
             .Range("JS1:JT1").columnwidth = 12
             .Range("JU1").columnwidth = 12
             .Range("JV1").columnwidth = 4
-            .Range("FC6:FJ" & ChokCount + 6).HorizontalAlignment = Excel.Constants.xlCenter
-            .Range(.Range("JU6"), .Range("JV" & ChokCount + 6)).HorizontalAlignment = Excel.Constants.xlCenter
-            .Range("KC6:KC" & ChokCount + 6).HorizontalAlignment = Excel.Constants.xlCenter
-            .Range(.Range("JS7"), .Range("JT" & ChokCount + 7)).NumberFormatLocal = ("#,##0")
+            .Range("FC6:FJ" & Tosu + 6).HorizontalAlignment = Excel.Constants.xlCenter
+            .Range(.Range("JU6"), .Range("JV" & Tosu + 6)).HorizontalAlignment = Excel.Constants.xlCenter
+            .Range("KC6:KC" & Tosu + 6).HorizontalAlignment = Excel.Constants.xlCenter
+            .Range(.Range("JS7"), .Range("JT" & Tosu + 7)).NumberFormatLocal = ("#,##0")
         End With
 
     End Sub
@@ -550,23 +550,23 @@ Module シート特別
         Dim Start1_Count, ChokC_Count, iCount, StartC_or_D As Integer
         Dim MYOS_Past, MYOSD_Past As Integer
         Dim Start3_Count, Start1, Start2, Start3A As Integer
-        Dim ChokCount As Integer = intVal(Tok.Tosu)
+        Dim Tosu As Integer = intVal(Tok.Tosu)
         Dim Start_Count As Integer = 1
         Dim Bamei_Kai As String
-        Dim Distance As String
-        Dim Koeta As String = ""
+        Dim LastDate As String
+        Dim KettoNo As String = ""
         Dim Sheet_VItem As Integer = 46
         Dim S_Day, S_Baba, S_Status As String
         ' Row 0 is unused and runner n sits at index n. DATA column 1 holds the runner number and
         ' column 2 the rate. Data_str column 1 holds the rank text and column 3 the formatted
         ' rate.
-        Dim DATA(ChokCount, 3) As Double
-        Dim Data_str(ChokCount, 3) As String
+        Dim DATA(Tosu, 3) As Double
+        Dim Data_str(Tosu, 3) As String
         Dim Rank_No As Integer
         Dim V1, V2 As Double
 
-        ReDim DATA(ChokCount, 3)
-        ReDim Data_str(ChokCount, 3)
+        ReDim DATA(Tosu, 3)
+        ReDim Data_str(Tosu, 3)
 
         'レース表示の範囲を選択しシート間で切替
         xlSheet = xlApp.ActiveWorkbook.Sheets(RaceNo)
@@ -595,17 +595,17 @@ Module シート特別
                 '==  KYOSO_SEを読んでフラグをセットShnにシートと外を区分している
                 '******************************************************************
 
-                For i = 1 To ChokCount
+                For i = 1 To Tosu
                     DoEvents()
                     UmaNum = i
                     If UmaNum > 0 Then
 
                         ' ToolStripProgressBar.Value throws once it passes Maximum, so Start +
-                        ' ChokCount - 1 must not exceed the last list row's SubItems(9).
+                        ' Tosu - 1 must not exceed the last list row's SubItems(9).
                         ProgressBar(Start + i - 1)
                         ' Example: runner 3 of 16 shows " 03 / 16 " before the name.
-                        StatusBarText(UmaNum.ToString(" 00 /") & ChokCount.ToString(" 00 ") & Tok.UmaBamei(i))
-                        Koeta = Tok.UmaKetto(i)
+                        StatusBarText(UmaNum.ToString(" 00 /") & Tosu.ToString(" 00 ") & Tok.UmaBamei(i))
+                        KettoNo = Tok.UmaKetto(i)
                         .Range("B" & (UmaNum + 6).ToString).Value = Tok.UmaNo(i)
                         .Range("C" & (UmaNum + 6).ToString).Value = Tok.UmaBamei(i)
                         .Range("F" & (UmaNum + 6).ToString).Value = Tok.UmaSex(i)
@@ -620,7 +620,7 @@ Module シート特別
 
                         ChokC_Count = 0
                         Bamei_Kai = ""
-                        Distance = ""
+                        LastDate = ""
                         ' Start_Count carries over from one runner to the next and only moves
                         ' forward to the last match. The SE file must therefore list each runner's
                         ' records at or after the previous runner's; records placed earlier are
@@ -628,7 +628,7 @@ Module シート特別
                         For BabaCount = Start_Count To Sei.Count
                             DoEvents()
                             Sei.Jv_READ(BabaCount)
-                            If Koeta = Sei.KettoNo Then
+                            If KettoNo = Sei.KettoNo Then
                                 ' RA is read at the same index as SE. Columns 35–39 are filled
                                 ' only when both records carry the same DateBabaRace; otherwise
                                 ' they stay blank.
@@ -637,12 +637,12 @@ Module シート特別
                                     Bamei_Kai = Sei.JvDate
                                 End If
                                 '同じ状態のレースが過去５レース進むまでリピートする。
-                                If Distance <> "" Then
+                                If LastDate <> "" Then
                                     ' Dates are compared as strings, so this relies on a
                                     ' fixed-width date form. A record newer than the one before
                                     ' ends the scan, so each horse's records must run newest
                                     ' first.
-                                    If Distance < Sei.JvDate Then
+                                    If LastDate < Sei.JvDate Then
                                         Exit For
                                     End If
                                 End If
@@ -657,7 +657,7 @@ Module シート特別
                                     ' against the race found just before and go to 159–162.
                                     .Range("G" & (UmaNum + 6).ToString).Value = Lotetion(Sei.JvDate, Tok.JvDate)
                                 Else
-                                    .Cells(UmaNum + 6, 158 + ChokC_Count).value = Lotetion(Sei.JvDate, Distance)
+                                    .Cells(UmaNum + 6, 158 + ChokC_Count).value = Lotetion(Sei.JvDate, LastDate)
                                 End If
 
                                 ' Only four dates fit in 163–166, so the fifth race's date is not
@@ -665,7 +665,7 @@ Module シート特別
                                 If ChokC_Count < 4 Then
                                     .Cells(UmaNum + 6, 163 + ChokC_Count).Value = Sei.JvDate
                                 End If
-                                Distance = Sei.JvDate
+                                LastDate = Sei.JvDate
                                 .Cells(UmaNum + 6, 34 + (ChokC_Count * 25)).Value = Sei.Baba
                                 '=外表示
                                 If Den.TrackUchiSoto = ("外") And Sei.DateBabaRace = Den.DateBabaRace Then
@@ -712,7 +712,7 @@ Module シート特別
                         ''***************************************************************************
 
                         Uma.Jv_READ(Start + i - 1)
-                        If Koeta = Uma.KettoNo Then
+                        If KettoNo = Uma.KettoNo Then
                             ' u_Count 1–3 copy the 1st, 2nd and 3rd counts; u_Count 4 adds counts
                             ' 4, 5 and 6 into the 外 column. Example: counts 5, 3, 2, 1, 0, 4 are
                             ' written as 5, 3, 2, 5.
@@ -776,40 +776,40 @@ Module シート特別
                 Next
             End With
             '******* 捕捉状態から表示状態に移行
-            .Range(.Range("C7"), .Range("D" & ChokCount + 7)).font.size = 10
-            .Range(.Range("P7"), .Range("Q" & ChokCount + 7)).font.size = 10
-            .Range(.Range("A7"), .Range("B" & ChokCount + 7)).HorizontalAlignment = Excel.Constants.xlCenter
-            .Range(.Range("D7"), .Range("J" & ChokCount + 7)).HorizontalAlignment = Excel.Constants.xlCenter
-            .Range(.Range("L7"), .Range("L" & ChokCount + 7)).HorizontalAlignment = Excel.Constants.xlCenter
-            .Range(.Range("N7"), .Range("Q" & ChokCount + 7)).HorizontalAlignment = Excel.Constants.xlCenter
-            .Range(.Range("T7"), .Range("AC" & ChokCount + 7)).HorizontalAlignment = Excel.Constants.xlCenter
-            .Range(.Range("AD7"), .Range("AD" & ChokCount + 7)).HorizontalAlignment = Excel.Constants.xlRight
-            .Range(.Range("AE7"), .Range("AF" & ChokCount + 7)).HorizontalAlignment = Excel.Constants.xlCenter
-            .Range(.Range("W7"), .Range("X" & ChokCount + 7)).NumberFormatLocal = "0.0"
+            .Range(.Range("C7"), .Range("D" & Tosu + 7)).font.size = 10
+            .Range(.Range("P7"), .Range("Q" & Tosu + 7)).font.size = 10
+            .Range(.Range("A7"), .Range("B" & Tosu + 7)).HorizontalAlignment = Excel.Constants.xlCenter
+            .Range(.Range("D7"), .Range("J" & Tosu + 7)).HorizontalAlignment = Excel.Constants.xlCenter
+            .Range(.Range("L7"), .Range("L" & Tosu + 7)).HorizontalAlignment = Excel.Constants.xlCenter
+            .Range(.Range("N7"), .Range("Q" & Tosu + 7)).HorizontalAlignment = Excel.Constants.xlCenter
+            .Range(.Range("T7"), .Range("AC" & Tosu + 7)).HorizontalAlignment = Excel.Constants.xlCenter
+            .Range(.Range("AD7"), .Range("AD" & Tosu + 7)).HorizontalAlignment = Excel.Constants.xlRight
+            .Range(.Range("AE7"), .Range("AF" & Tosu + 7)).HorizontalAlignment = Excel.Constants.xlCenter
+            .Range(.Range("W7"), .Range("X" & Tosu + 7)).NumberFormatLocal = "0.0"
 
             SelectCell = .Range("A6:KC6")
             Call BorderIn(1)
             Call BorderOut(1)
-            ' UmaNum equals ChokCount after the loop, so borders cover runner rows 7 to ChokCount
+            ' UmaNum equals Tosu after the loop, so borders cover runner rows 7 to Tosu
             ' + 6 from A to KC (column 289).
             SelectCell = .Range("A7:KC" & UmaNum + 6)
             Call BorderIn(2)
             Call BorderOut(2)
 
             '************************  Rankの表示　***************************
-            If ChokCount > 8 Then
+            If Tosu > 8 Then
                 Rank_No = 8
             Else
-                Rank_No = ChokCount
+                Rank_No = Tosu
             End If
             ' Rank is 1 plus the number of other runners with a strictly larger positive value, so
             ' ties share a rank and the next rank is skipped. Values 800, 800, 500 give 1, 1, 3.
             ' Runners at 0 get no L/M cell.
-            For jj = 1 To ChokCount
+            For jj = 1 To Tosu
                 Rank_No = 1
                 V1 = DATA(jj, 2)
                 If DATA(jj, 2) > 0 Then
-                    For AAA = 1 To ChokCount
+                    For AAA = 1 To Tosu
                         V2 = DATA(AAA, 2)
                         If V1 < V2 And V2 > 0 And jj <> AAA Then
                             Rank_No = Rank_No + 1
@@ -818,7 +818,7 @@ Module シート特別
                 End If
                 Select Case V1
                     Case Is = 0
-                        Data_str(jj, 1) = ChokCount.ToString
+                        Data_str(jj, 1) = Tosu.ToString
                     Case Else
                         Data_str(jj, 1) = Rank_No.ToString
                 End Select

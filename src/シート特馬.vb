@@ -118,7 +118,7 @@ Module シート特馬
 		Dim BirthDate As String
 		Dim KekkaDate As String
 		Dim LoopCount As Integer
-		Dim MuskeyCheck As String
+		Dim KettoNo As String
 		Dim JvLine As Integer
 		Dim ReadCount As Integer
 		Dim Rank As Double
@@ -208,11 +208,11 @@ Module シート特馬
 					BirthDate = ""
 					JvLine = 1
 
-					MuskeyCheck = Tok.UmaKetto(ShutsudoRace)
+					KettoNo = Tok.UmaKetto(ShutsudoRace)
 					For LoopCount = JvLine To Seij.Count()
 						DoEvents()
 						Seij.Jv_READ(LoopCount)
-						If MuskeyCheck = Seij.KettoNo Then
+						If KettoNo = Seij.KettoNo Then
 							If BirthDate = "" Then
 								BirthDate = Seij.JvDate
 							End If
@@ -321,7 +321,7 @@ Module シート特馬
 					' UM records are read by cumulative runner position and scored only when the
 					' pedigree number matches.
 					Call Uma.Jv_READ(Start + ShutsudoRace - 1)
-					If MuskeyCheck = Uma.KettoNo Then
+					If KettoNo = Uma.KettoNo Then
 						If Tok.TrackRyaku = "障" Then '障害レース　総数に障害で取った数のみ
 							' Score is the jump prize total, divided by jump starts (all minus
 							' flat), divided by age (race year minus birth year). For example,

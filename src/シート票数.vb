@@ -23,7 +23,7 @@ Module シート票数
         Dim RaceNo As Integer = 0
         Dim SoutaiCount As Integer = 0
         Dim Y As Integer
-        Dim fileLXS As String
+        Dim fileXLS As String
         Dim fileDen As String
         With Excel案内.Items
             If .Count = 0 Then Exit Sub
@@ -37,7 +37,7 @@ Module シート票数
             ' Both data files are opened once, from the key of the first row, and serve every
             ' checked row.
             Dim KEY17 = .Item(0).SubItems(7).Text
-            fileLXS = xlsPath & Left(KEY17, 4) & "\"
+            fileXLS = xlsPath & Left(KEY17, 4) & "\"
             fileDen = DenPath & "Den\" & Left(KEY17, 4) & "\" & KEY17
             Hyo = New vHyo
             Hyo3 = New vHyo3
@@ -68,7 +68,7 @@ Module シート票数
                         ' index 1 or higher and the save loop below starts at 1.
                         ReDim Preserve xlBooks(xlWorkBooks)
                         xlBooks(xlWorkBooks) = KEY17 & "HY.xlsx"
-                        GetExcel(fileLXS, KEY17 & "HY.xlsx", 2)
+                        GetExcel(fileXLS, KEY17 & "HY.xlsx", 2)
                         ' Stops the whole run when the Excel version is below 12, the first
                         ' version that handles .xlsx; the settings after the loop are still
                         ' restored.

@@ -14,19 +14,19 @@ Module シート馬毎
     Public Sub Excel_UMA_SEI()
         Dim T As Integer = 0
         Dim wDATE As Date = Now
-        Dim ListView1 As ListView = frmMain.ListView2
+        Dim lvList As ListView = frmMain.ListView2
         Dim ToolProgressBar As ToolStripProgressBar = frmMain.ToolStripProgressBar1
 
         Dim CkCount As Integer = 0
-        Dim PrevRace1 As Integer = 0
+        Dim RaceNo As Integer = 0
         Dim T1 As Integer = 0
-        Dim Lrof As Integer
-        Dim Lrot As Integer
+        Dim Start As Integer
+        Dim Finish As Integer
 
         frmMain.ToolStripStatusLabel4.Text = ""
 
         'ラジオボタンレース毎のカウント
-        With ListView1.Items
+        With lvList.Items
             If .Count = 0 Then Exit Sub
             For T = 0 To .Count - 1
                 If .Item(T).Checked = True Then
@@ -103,19 +103,19 @@ Module シート馬毎
                         ' Columns 8 and 9 hold the first and last SE record numbers for this race.
                         ' Column 9 is also the running progress value, so it must grow down the
                         ' list.
-                        Lrof = intVal(.Item(T).SubItems(8).Text)
-                        Lrot = intVal(.Item(T).SubItems(9).Text)
+                        Start = intVal(.Item(T).SubItems(8).Text)
+                        Finish = intVal(.Item(T).SubItems(9).Text)
                         frmMain.Text = .Item(T).Text & " " & .Item(T).SubItems(1).Text & " " & Trim(.Item(T).SubItems(3).Text & " " & .Item(T).SubItems(2).Text)
                         ' List row T maps to record T+1 of RA.txt, so the list order must match
                         ' the file order.
                         Den.Jv_READ(T + 1)
                         Rec.Jv_READ(Den.RecKEY)
                         T1 = intVal(Den.Tosu)
-                        PrevRace1 = intVal(.Item(T).SubItems(1).Text)
+                        RaceNo = intVal(.Item(T).SubItems(1).Text)
                         If Sei.FileExists = True Then
-                            ' PrevRace1 is the race number and is used as the sheet index, so the
+                            ' RaceNo is the race number and is used as the sheet index, so the
                             ' workbook needs at least that many sheets.
-                            Sheet_Uma(PrevRace1, Lrof, Lrot)
+                            Sheet_Uma(RaceNo, Start, Finish)
                         End If
                     End If
                     .Item(T).Checked = False
@@ -164,8 +164,8 @@ Module シート馬毎
         Dim ColumnW() As String
         Dim TosuMax As Integer
         Dim UmaRanking(,) As Double
-        Dim BatuKey As Integer
-        Dim BatuIndex() As Integer
+        Dim LastWak As Integer
+        Dim WakStart() As Integer
         With xlApp.ActiveWorkbook.Sheets(RaceNo)
             ' The sheet is cleared and filled white (palette index 2) before anything is written,
             ' so a rerun replaces the sheet rather than adding to it.
@@ -310,8 +310,8 @@ Module シート馬毎
         ' row goes out of range.
         ReDim UmaRanking(TosuMax, 3)
 
-        ReDim BatuIndex(18)
-        BatuKey = 0
+        ReDim WakStart(18)
+        LastWak = 0
         T2 = 0
 
         ' Must run after the Clear above, since it writes the row 6 headings and the runner-table
@@ -327,10 +327,10 @@ Module シート馬毎
                     ProgressBar(T)
                     StatusBarText(T3.ToString("00 / ") & TosuMax.ToString("00 ") & Sei.Bamei)
 
-                    If BatuKey <> Val(Sei.Wak) Then
+                    If LastWak <> Val(Sei.Wak) Then
                         T2 += 1
-                        BatuKey = intVal(Sei.Wak)
-                        BatuIndex(T2) = T3
+                        LastWak = intVal(Sei.Wak)
+                        WakStart(T2) = T3
                     End If
 
                     .Range("C" & CStr(T3 + 6)).Interior.ColorIndex = シートエクセル.Sheet_Color(intVal(Sei.Wak))
@@ -393,24 +393,24 @@ Module シート馬毎
 
 
                     Row = 0
-                    Dim Chakujun As Integer = 0
-                    Dim Ninki As Integer = 0
-                    Dim SanAshi As Integer = 0
-                    Dim Queri As Integer = 1
+                    Dim Chaku1 As Integer = 0
+                    Dim Chaku2 As Integer = 0
+                    Dim Chaku3 As Integer = 0
+                    Dim JvLine As Integer = 1
                     Dim wKyousokuKey As String
 
                     ' The first interval is measured from this race's date. After that the key
                     ' moves to each past run's date, so each row's gap is to the run listed above
                     ' it, in file order.
                     wKyousokuKey = Den.JvDate
-                    For t9 As Integer = Queri To Seij.Count
+                    For t9 As Integer = JvLine To Seij.Count
                         DoEvents()
                         Seij.Jv_READ(t9)
                         ' Every SE.jra record is scanned for each runner. Matching on KettoNo
                         ' collects all of the horse's past runs.
                         If Sei.KettoNo = Seij.KettoNo Then
 
-                            Queri = t9
+                            JvLine = t9
                             Row += 1
 
                             If wKyousokuKey <> "" Then
@@ -458,17 +458,17 @@ Module シート馬毎
                             .Cells(RowEnd + Row, 34).Value = Seij.ChakuWinName(2)
 
                             ' Val of a blank or non-numeric finish gives 0. That run counts as
-                            ' neither 1st, 2nd nor 3rd, so it lands in the 着外 total. Chakujun,
-                            ' Ninki and SanAshi hold the 1st, 2nd and 3rd counts.
+                            ' neither 1st, 2nd nor 3rd, so it lands in the 着外 total. Chaku1,
+                            ' Chaku2 and Chaku3 hold the 1st, 2nd and 3rd counts.
                             Dim Chak As Double = Val(Seij.ChakuKakutei)
                             If Chak = 1 Then
-                                Chakujun += 1
+                                Chaku1 += 1
                                 .Cells(RowEnd + Row, 11).Interior.ColorIndex = 38
                             ElseIf Chak = 2 Then
-                                Ninki += 1
+                                Chaku2 += 1
                                 .Cells(RowEnd + Row, 11).Interior.ColorIndex = 34
                             ElseIf Chak = 3 Then
-                                SanAshi += 1
+                                Chaku3 += 1
                                 .Cells(RowEnd + Row, 11).Interior.ColorIndex = 36
                             End If
 
@@ -510,11 +510,11 @@ Module シート馬毎
                     '罫線
                     If Row > 0 Then
                         .Cells(RowEnd - 1, 14).Value = Row
-                        .Cells(RowEnd - 1, 15).Value = Chakujun
-                        .Cells(RowEnd - 1, 16).Value = Ninki
-                        .Cells(RowEnd - 1, 17).Value = SanAshi
+                        .Cells(RowEnd - 1, 15).Value = Chaku1
+                        .Cells(RowEnd - 1, 16).Value = Chaku2
+                        .Cells(RowEnd - 1, 17).Value = Chaku3
                         ' Runs that are not 1st, 2nd or 3rd, including blank finishes, go to 着外.
-                        .Cells(RowEnd - 1, 18).Value = Row - (Chakujun + Ninki + SanAshi)
+                        .Cells(RowEnd - 1, 18).Value = Row - (Chaku1 + Chaku2 + Chaku3)
 
                         .Range(.Cells(RowEnd + 1, 15), .Cells(RowEnd + Row, 16)).NumberFormatLocal = "0.0"
 
