@@ -248,7 +248,6 @@ Module シートエクセル
     ''' </summary>
     Public Sub Excel_Save(xlsBook As String, OldXLS As Integer)
 
-        ' kill 終了.掃除考慮
         If Process.GetProcessesByName("Excel").Length = 0 Then
         Else
             ' This local reference hides the module-level xlApp and is released before the sub
