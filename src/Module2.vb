@@ -15,8 +15,6 @@ Module シートエクセル
     WithEvents Hlp As Process
 
     Private Sub Process1_Exited(ByVal sender As Object, ByVal e As System.EventArgs) Handles Hlp.Exited
-        Dim RetBool As Boolean = False
-
         End
         Hlp = New Process
         AddHandler Hlp.Exited, AddressOf Process1_Exited
@@ -25,10 +23,7 @@ Module シートエクセル
         Hlp.StartInfo.FileName = AppPath() & "JvPadock.chm"
         Hlp.Start()
 
-        RetBool = True
-        If RetBool = True Then
-            Hlp.CloseMainWindow()
-        End If
+        Hlp.CloseMainWindow()
     End Sub
 
     ''' <summary>
@@ -253,7 +248,6 @@ Module シートエクセル
     ''' </summary>
     Public Sub Excel_Save(xlsBook As String, OldXLS As Integer)
 
-        ' kill 終了.掃除考慮
         If Process.GetProcessesByName("Excel").Length = 0 Then
         Else
             ' This local reference hides the module-level xlApp and is released before the sub
