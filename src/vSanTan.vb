@@ -185,11 +185,9 @@ Public Class vSanTan
     End Function
 
     Public Function DateBabaRace() As String
-        Dim s As String
         ' The key is year(4) + month(2) + day(2) + venue code(2) + race number(2), 12 characters
         ' in all. The Yomi passed to Jv_READ must be built the same way.
-        s = Year() & Month() & Day() & BabaNo() & RaceNo()
-        Return s
+        Return Year() & Month() & Day() & BabaNo() & RaceNo()
     End Function
 
     Public Function JraDataFile() As Boolean
@@ -279,17 +277,13 @@ Public Class vSanTan
     End Sub
 
     Public Function PatFile() As String          'ダウンロードファイル名パス名
-        Dim s As String
         ' Venue code and race number are written in hexadecimal, with the race number in lower
         ' case. For example, race 10 becomes "a" and race 12 becomes "c".
-        s = "To-" + Hex(BabaNo) + Format(Nichi(), "0") + LCase(Hex(Race)) + ".jra"
-        Return s
+        Return "To-" + Hex(BabaNo) + Format(Nichi(), "0") + LCase(Hex(Race)) + ".jra"
     End Function
 
     Public Function FileExists() As Boolean
-        Dim sPath As Boolean
-        sPath = OdzFile
-        Return sPath
+        Return OdzFile
     End Function
 
     Public Function Week() As String
@@ -301,33 +295,23 @@ Public Class vSanTan
     End Function
 
     Public Function JvDate() As String          'JVDATA日付表示
-        Dim sDate As String
-        sDate = Year() & "/" & Month() & "/" & Day()
-        Return sDate
+        Return Year() & "/" & Month() & "/" & Day()
     End Function
 
     Public Function xDate() As String          'yyyyMMdd
-        Dim sDate As String
-        sDate = Year() & Month() & Day()
-        Return sDate
+        Return Year() & Month() & Day()
     End Function
 
     Public Function LuckeyNumber() As String
-        Dim s As String
-        s = ""
-        Return s
+        Return ""
     End Function
 
     Public Function GetOdds() As String          '発表時刻（日時分）
-        Dim ss As String
-        ss = Right(HappyoTime, 4)
-        Return ss
+        Return Right(HappyoTime, 4)
     End Function
 
     Public Function GetOddsDate() As String          '発表時刻（年日時分）
-        Dim ss As String
-        ss = Year() & HappyoTime()
-        Return ss
+        Return Year() & HappyoTime()
     End Function
 
     Public Function GetOddsDatejv() As String
@@ -414,9 +398,7 @@ Public Class vSanTan
     End Function
 
     Public Function BabaNo() As String
-        Dim s As String
-        s = JyoCD()
-        Return s           '場所　　数字返し
+        Return JyoCD()           '場所　　数字返し
     End Function
 
     Public Function Kaiji() As String
@@ -443,16 +425,11 @@ Public Class vSanTan
     End Function
 
     Public Function OddsDate() As String
-        Dim s As String
-        s = Mid(HappyoTime, 1, 2) & "/" & Mid(HappyoTime, 3, 2)
-
-        Return s
+        Return Mid(HappyoTime, 1, 2) & "/" & Mid(HappyoTime, 3, 2)
     End Function
 
     Public Function OddsTime() As String
-        Dim s As String
-        s = Mid(HappyoTime, 5, 2) & ":" & Mid(HappyoTime, 7, 2)
-        Return s
+        Return Mid(HappyoTime, 5, 2) & ":" & Mid(HappyoTime, 7, 2)
     End Function
 
     ''' <summary>
@@ -461,9 +438,7 @@ Public Class vSanTan
     ''' </summary>
     Public Function Tosu() As String
         '出走頭数
-        Dim ts As String
-        ts = TorokuTosu()
-        Return ts
+        Return TorokuTosu()
     End Function
 
     Public Function TorokuTosu() As String          '登録頭数
@@ -511,27 +486,19 @@ Public Class vSanTan
     End Function
 
     Public Function Uma1(ByVal No1 As Integer, ByVal No2 As Integer, ByVal No3 As Integer) As String          '１着馬番１～
-        Dim ss As String
-        ss = StrNumber(Num1(Tods(No1, No2, No3)), 2)
-        Return ss
+        Return StrNumber(Num1(Tods(No1, No2, No3)), 2)
     End Function
 
     Public Function Uma2(ByVal No1 As Integer, ByVal No2 As Integer, ByVal No3 As Integer) As String          '2着馬番１～
-        Dim ss As String
-        ss = StrNumber(Num2(Tods(No1, No2, No3)), 2)
-        Return ss
+        Return StrNumber(Num2(Tods(No1, No2, No3)), 2)
     End Function
 
     Public Function Uma3(ByVal No1 As Integer, ByVal No2 As Integer, ByVal No3 As Integer) As String          '3着馬番１～
-        Dim ss As String
-        ss = StrNumber(Num3(Tods(No1, No2, No3)), 2)
-        Return ss
+        Return StrNumber(Num3(Tods(No1, No2, No3)), 2)
     End Function
 
     Public Function Uma(ByVal No1 As Integer, ByVal No2 As Integer, ByVal No3 As Integer) As String          '馬番
-        Dim ss As String
-        ss = Uma1(No1, No2, No3) & "-" & Uma2(No1, No2, No3) & "-" & Uma3(No1, No2, No3)
-        Return ss
+        Return Uma1(No1, No2, No3) & "-" & Uma2(No1, No2, No3) & "-" & Uma3(No1, No2, No3)
     End Function
 
     ''' <summary>
@@ -553,9 +520,7 @@ Public Class vSanTan
     End Function
 
     Public Function Ninki(ByVal No1 As Integer, ByVal No2 As Integer, ByVal No3 As Integer) As String          '人気
-        Dim ss As String
-        ss = UmarenNinki(Tods(No1, No2, No3))
-        Return ss
+        Return UmarenNinki(Tods(No1, No2, No3))
     End Function
 
     ''' <summary>
@@ -566,27 +531,19 @@ Public Class vSanTan
     End Function
 
     Public Function zUma(ByVal Index As Integer) As String          '単勝馬番
-        Dim ss As String
-        ss = zUma1(Index) & "-" & zUma2(Index)
-        Return ss
+        Return zUma1(Index) & "-" & zUma2(Index)
     End Function
 
     Public Function zUma1(ByVal Index As Integer) As String          '単勝馬番
-        Dim ss As String
-        ss = StrNumber(Num1(Index), 2)
-        Return ss
+        Return StrNumber(Num1(Index), 2)
     End Function
 
     Public Function zUma2(ByVal Index As Integer) As String          '単勝馬番
-        Dim ss As String
-        ss = StrNumber(Num2(Index), 2)
-        Return ss
+        Return StrNumber(Num2(Index), 2)
     End Function
 
     Public Function zUma3(ByVal Index As Integer) As String          '単勝馬番
-        Dim ss As String
-        ss = StrNumber(Num3(Index), 2)
-        Return ss
+        Return StrNumber(Num3(Index), 2)
     End Function
 
     ''' <summary>
@@ -607,52 +564,38 @@ Public Class vSanTan
     End Function
 
     Public Function zNinki(ByVal Index As Integer) As String          '人気
-        Dim ss As String
         ' Val drops leading zeros, so "0012" becomes "12".
-        ss = CStr(Val(UmarenNinki(Index)))
-        Return ss
+        Return CStr(Val(UmarenNinki(Index)))
     End Function
 
     ''' <summary>
     ''' Valid only after Odds_Ninki has run. Index is a horse number.
     ''' </summary>
     Public Function Rank(ByVal Index As Integer) As Integer          '人気順の時のオッズの順位
-        Dim ss As Integer
-        ss = CInt(OdzNinki(Index))
-        Return ss
+        Return CInt(OdzNinki(Index))
     End Function
 
     ''' <summary>
     ''' Valid only after Odds_Ninki has run. Index is a rank.
     ''' </summary>
     Public Function RankUma(ByVal Index As Integer) As Integer          '人気順の時のオッズの順位
-        Dim ss As Integer
-        ss = CInt(UmaNinki(Index))
-        Return ss
+        Return CInt(UmaNinki(Index))
     End Function
 
     Public Function SrtOdds(ByVal Index As Integer) As String          '単勝オッズへの構造体
-        Dim ss As String
-        ss = Odz(Index).Odds
-        Return ss
+        Return Odz(Index).Odds
     End Function
 
     Public Function SrtUma1(ByVal Index As Integer) As Integer          '単勝オッズへの構造体
-        Dim ss As Integer
-        ss = Odz(Index).Uma1
-        Return ss
+        Return Odz(Index).Uma1
     End Function
 
     Public Function SrtUma2(ByVal Index As Integer) As Integer          '単勝オッズへの構造体
-        Dim ss As Integer
-        ss = Odz(Index).Uma2
-        Return ss
+        Return Odz(Index).Uma2
     End Function
 
     Public Function SrtUma3(ByVal Index As Integer) As Integer          '単勝オッズへの構造体
-        Dim ss As Integer
-        ss = Odz(Index).Uma3
-        Return ss
+        Return Odz(Index).Uma3
     End Function
 
     ''' <summary>
