@@ -556,9 +556,7 @@ Public Class vSanFuk
 
     Public Function BabaNo() As String
 
-        Dim Code As String
-        Code = JyoCD()
-        BabaNo = Code
+        BabaNo = JyoCD()
 
     End Function
     Public Function Kaiji() As String

@@ -524,10 +524,7 @@ skip:
     End Function
     Public Function BabaNo() As String
 
-        Dim Uo As String
-
-        Uo = JyoCD()
-        BabaNo = Uo
+        BabaNo = JyoCD()
 
     End Function
     Public Function Kaiji() As String

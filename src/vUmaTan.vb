@@ -274,18 +274,13 @@ Public Class vUmaTan
         Return Year() & Month() & Day()
     End Function
     Public Function LuckeyNumber() As String
-        Dim strBuf As String = ""
-        Return strBuf
+        Return ""
     End Function
     Public Function GetOdds() As String
-        Dim Today As String
-        Today = Right(HappyoTime(), 4)
-        Return Today
+        Return Right(HappyoTime(), 4)
     End Function
     Public Function GetOddsDate() As String
-        Dim Today As String
-        Today = Year() & HappyoTime()
-        Return Today
+        Return Year() & HappyoTime()
     End Function
     Public Function GetOddsDatejv() As String
         Dim Today As String

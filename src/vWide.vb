@@ -280,9 +280,7 @@ Public Class vWide
 
     '''''Ç±Ç±Ç©ÇÁè„ÇÕí«â¡
     Public Function FileExists() As Boolean
-        Dim a As Boolean
-        a = OdzFile
-        Return a
+        Return OdzFile
     End Function
 
     '''''Ç±Ç±Ç‹Ç≈
