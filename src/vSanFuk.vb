@@ -58,13 +58,13 @@ Public Class vSanFuk
             sr.Close()
 
             Dim strBuff() As String = Split(strText, vbNewLine)
-            Dim SithisepoNum As Integer = strBuff.GetUpperBound(0)
+            Dim UpperNo As Integer = strBuff.GetUpperBound(0)
             ' Only the last line of the file is used. If the file ends with a newline, the final
             ' split element is empty and the line before it is taken.
-            Me.DenText = strBuff(SithisepoNum)
-            If SithisepoNum > 0 Then
-                If strBuff(SithisepoNum).Trim = "" Then
-                    Me.DenText = strBuff(SithisepoNum - 1)
+            Me.DenText = strBuff(UpperNo)
+            If UpperNo > 0 Then
+                If strBuff(UpperNo).Trim = "" Then
+                    Me.DenText = strBuff(UpperNo - 1)
                 End If
             End If
 
@@ -115,11 +115,11 @@ Public Class vSanFuk
 
 
             Dim strBuff() As String = Split(strText, vbNewLine)
-            Dim SithisepoNum As Integer = strBuff.GetUpperBound(0)
-            Me.DenText = strBuff(SithisepoNum)
-            If SithisepoNum > 0 Then
-                If strBuff(SithisepoNum).Trim = "" Then
-                    Me.DenText = strBuff(SithisepoNum - 1)
+            Dim UpperNo As Integer = strBuff.GetUpperBound(0)
+            Me.DenText = strBuff(UpperNo)
+            If UpperNo > 0 Then
+                If strBuff(UpperNo).Trim = "" Then
+                    Me.DenText = strBuff(UpperNo - 1)
                 End If
             End If
 
@@ -321,7 +321,7 @@ Public Class vSanFuk
         End If
 
         Dim TotalOdds As Double
-        Dim StrOdds As Double
+        Dim OdzOdds As Double
 
 
         Erase SrtOdz
@@ -338,11 +338,11 @@ Public Class vSanFuk
                         ' Scratched combinations format to text whose Val is 0. They count as
                         ' 99999.9 so that horse's total is pushed far up.
                         If cnv = 0 Then
-                            StrOdds = 99999.9
+                            OdzOdds = 99999.9
                         Else
-                            StrOdds = Val(Odds(Axis, i, j))
+                            OdzOdds = Val(Odds(Axis, i, j))
                         End If
-                        TotalOdds = TotalOdds + StrOdds
+                        TotalOdds = TotalOdds + OdzOdds
                     End If
                 End If
             Next j

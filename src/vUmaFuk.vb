@@ -200,12 +200,12 @@ Public Class vUmaFuk
         If System.IO.File.Exists(Yomi) = True Then
             Dim Yomiをオープン As New System.IO.StreamReader(Yomi, System.Text.Encoding.Default)
             While Yomiをオープン.EndOfStream = False
-                Dim strYomilength As String
-                strYomilength = Yomiをオープン.ReadLine()
-                If strYomilength.Trim = "" Then GoTo skip
+                Dim strLine As String
+                strLine = Yomiをオープン.ReadLine()
+                If strLine.Trim = "" Then GoTo skip
                 kz = kz + 1
                 ReDim Preserve strOdds(kz)
-                strOdds(kz) = strYomilength
+                strOdds(kz) = strLine
 skip:
             End While
 

@@ -283,13 +283,13 @@ Public Class vUmaTan
         Return Year() & HappyoTime()
     End Function
     Public Function GetOddsDatejv() As String
-        Dim Today As String
+        Dim strBuf As String
         ' A HappyoTime starting with "00" has no announcement month, so the race date is returned
         ' instead.
         If Left(HappyoTime(), 2) = "00" Then : Return JvDate()
-        Else : Today = Year() & "/" & OddsDate() & " " & OddsTime()
+        Else : strBuf = Year() & "/" & OddsDate() & " " & OddsTime()
         End If
-        Return Today
+        Return strBuf
     End Function
     Public Function Spec() As String
         Return Mid(DenText, 1, 2)
@@ -319,26 +319,26 @@ Public Class vUmaTan
         Return chkData
     End Function
     Public Function Kakutei() As String
-        Dim Today As String
+        Dim strBuf As String
         Select Case DataKubun()
             Case "1"        'ﾄｰﾀﾙﾃﾞｰﾀ
-                Today = OddsTime()
+                strBuf = OddsTime()
             Case "2"        '前日売最終
-                Today = "前日売最終"
+                strBuf = "前日売最終"
             Case "3"        '最終
-                Today = "最終"
+                strBuf = "最終"
             Case "4"        '確定
-                Today = "確定"
+                strBuf = "確定"
             Case "5"        '月曜確定
-                Today = "確定(月曜)"
+                strBuf = "確定(月曜)"
             Case "9"        'ﾚｰｽ中止
-                Today = "レース中止"
+                strBuf = "レース中止"
             Case "0"        'ﾚｺｰﾄﾞ削除
-                Today = "レコード削除"
+                strBuf = "レコード削除"
             Case Else
-                Today = ""
+                strBuf = ""
         End Select
-        Return Today
+        Return strBuf
     End Function
     ''' <summary>
     ''' MakeDate uses characters 4 to 11 as YYYYMMDD. The race date fields start at 12.

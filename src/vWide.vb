@@ -188,7 +188,7 @@ Public Class vWide
     End Function
     Public Sub Odds_Ninki()
 
-        Dim Dmy As Double, Dmy1 As Double, Dmy2 As Double
+        Dim AddOdds As Double, OddsSum As Double, OddsVal As Double
 
 
         If OdzFile Then
@@ -202,21 +202,21 @@ Public Class vWide
                         ' of the sum. A text marker such as ﾄﾘｹｼ has Val 0 and is counted as
                         ' 9999.9, which pushes that horse toward the back.
                         If Trim(Odds(i, j)) <> "" Then
-                            Dmy2 = Val(Odds(i, j))
-                            If Dmy2 = 0 Then
-                                Dmy = 9999.9
+                            OddsVal = Val(Odds(i, j))
+                            If OddsVal = 0 Then
+                                AddOdds = 9999.9
                             Else
-                                Dmy = Val(Odds(i, j))
+                                AddOdds = Val(Odds(i, j))
                             End If
-                            Dmy1 = Dmy1 + Dmy
+                            OddsSum = OddsSum + AddOdds
                         End If
                     End If
                 Next
                 ' The row for each horse holds the sum of its low odds against every other horse.
-                ' Dmy1 is reset below so the next horse starts from 0.
-                SrtOdz(i, 1) = Dmy1
+                ' OddsSum is reset below so the next horse starts from 0.
+                SrtOdz(i, 1) = OddsSum
                 SrtOdz(i, 2) = i
-                Dmy1 = 0
+                OddsSum = 0
             Next
             Srt.Sort_Min(SrtOdz, t, 1, 2)
             ReDim OdzNinki(t)
@@ -235,7 +235,7 @@ Public Class vWide
 
     Public Sub Odds_Ninki_Sort()
 
-        Dim Dmy As Double
+        Dim OddsVal As Double
         If OdzFile Then
             ' Clearing Odz means slots past k stay empty when fewer than 153 pairs have odds.
             ' Index 0 is never filled.
@@ -249,8 +249,8 @@ Public Class vWide
                 ' of pairs that have odds.
                 If Val(zOdds(i)) <> 0 Then
                     k = k + 1
-                    Dmy = Val(zOdds(i))
-                    If Dmy = 0 Then
+                    OddsVal = Val(zOdds(i))
+                    If OddsVal = 0 Then
                         SrtOdz(k, 1) = "9999.9"      'ODDSÇ™0ÇÃï˚Ç‡Ç”ÇÈÇ∑ÇÈ2006.5.24
                     Else
                         SrtOdz(k, 1) = Format(Val(zOdds(i)), "000000.0")
