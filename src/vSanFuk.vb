@@ -332,7 +332,7 @@ Public Class vSanFuk
             For j = 1 To t
                 ' Ordered pairs are summed, so each trio containing the axis horse is counted
                 ' twice. For i = Axis every pair is skipped and its total stays 0.
-                If i <> j And Axis <> i And Axis <> j And i <> j Then
+                If i <> j And Axis <> i And Axis <> j Then
                     If Trim(Odds(Axis, i, j)) <> "" Then
                         Dim cnv = Val(Odds(Axis, i, j))
                         ' Scratched combinations format to text whose Val is 0. They count as
@@ -413,7 +413,7 @@ Public Class vSanFuk
 
         ' The venue code and race number are written in hex, the race number in lower case, so
         ' race 11 becomes b.
-        PatFile = "Yo-" & Hex(BabaNo()) & Format((Nichi), "0") & LCase(Hex(Race())) & ".jra"
+        PatFile = "Yo-" & Hex(BabaNo()) & Format(Nichi(), "0") & LCase(Hex(Race())) & ".jra"
 
     End Function
     Public Function Week() As String

@@ -514,7 +514,7 @@ Public Class vSanTan
             Case "0000000" : ss = Space(8)
             Case "-------" : ss = Space(4) + "ﾄﾘｹｼ"
             Case "*******" : ss = Space(4) + "ﾄﾘｹｼ"
-            Case Else : ss = StrNumber((Left(sp, 6)), 6) + "." & Right(sp, 1)
+            Case Else : ss = StrNumber(Left(sp, 6), 6) + "." & Right(sp, 1)
         End Select
         Return ss
     End Function
@@ -558,7 +558,7 @@ Public Class vSanTan
             Case "0000000" : ss = Space(8)
             Case "-------" : ss = Space(4) + "ﾄﾘｹｼ"
             Case "*******" : ss = Space(4) + "ﾄﾘｹｼ"
-            Case Else : ss = StrNumber((Left(sp, 6)), 6) + "." & Right(sp, 1)
+            Case Else : ss = StrNumber(Left(sp, 6), 6) + "." & Right(sp, 1)
         End Select
         Return ss
     End Function
