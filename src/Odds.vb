@@ -263,7 +263,7 @@ Module シートオッズ
                     Y += 1
                     .Cells(5 + Y, 1).Value = Val(Wak.zNinki(X))
                     .Cells(5 + Y, 2).Value = Wak.zWak1(X)
-                    .Cells(5 + Y, 3).Value = Wak.zWAk2(X)
+                    .Cells(5 + Y, 3).Value = Wak.zWak2(X)
                     .Cells(5 + Y, 4).Value = Trim(Wak.zOdds(X))
                 End If
             Next

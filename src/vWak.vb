@@ -722,8 +722,8 @@ Public Class vWak
         zWak1 = StrNumber(Num1(Index), 1)
     End Function
 
-    Public Function zWAk2(ByVal Index As Integer) As String
-        zWAk2 = StrNumber(Num2(Index), 1)
+    Public Function zWak2(ByVal Index As Integer) As String
+        zWak2 = StrNumber(Num2(Index), 1)
     End Function
 
     Public Function zOdds(ByVal Index As Integer) As String
